@@ -319,7 +319,7 @@ Class objAppraisal
             gLogs.WriteToLog(ex, True, "")
         End Try
     End Sub
-    Friend Overrides Function RunToolsOption(ByVal fieldName As String, ByVal buttonText As String, ByVal fieldValue As String, ByVal ctrlAction As Integer, Optional ByVal currentKeyID As String = "") As Boolean
+    Friend Overrides Function RunToolsOption(ByVal fieldName As String, Optional ByVal buttonText As String = "", Optional ByVal fieldValue As String = "", Optional ByVal ctrlAction As Integer = 0, Optional ByVal currentKeyID As String = "") As Boolean
         Dim bSuccess As Boolean = False
         Try
 

@@ -287,7 +287,7 @@ Class objSysReports
 		End Try
 	End Sub
 
-	Friend Overrides Function RunToolsOption(ByVal fieldName As String, ByVal buttonText As String, ByVal fieldValue As String, ByVal ctrlAction As Integer, ByVal currentKeyID As String) As Boolean
+	Friend Overrides Function RunToolsOption(ByVal fieldName As String, Optional ByVal buttonText As String = "", Optional ByVal fieldValue As String = "", Optional ByVal ctrlAction As Integer = 0, Optional ByVal currentKeyID As String = "") As Boolean
 		Dim retVal As Boolean = False
 		Try
 			Select Case buttonText

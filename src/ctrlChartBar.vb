@@ -1,0 +1,30 @@
+''' <summary>
+''' Bar chart drawn with GDI+ on Panel1.
+''' </summary>
+Friend Class ctrlChartBar
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents Panel1 As New Panel With {.Dock = DockStyle.Fill}
+
+    Friend Event _RequestLogError(ByVal sourceAction As String, ByVal errorMessage As String)
+
+    Public Sub New()
+        Me.Controls.Add(Panel1)
+    End Sub
+
+    Friend Sub LoadChart(ByVal thisTable As DataTable, ByVal displayTextField As String, ByVal valueField As String, ByVal sortByGroupFld As Boolean,
+                         ByVal numDecimals As Integer, ByVal chartTitle As String, ByVal calculationType As String, ByVal excludeEmptyValues As Boolean,
+                         ByVal includeCountsOnLegend As Boolean, ByVal countsExcludeZeros As Boolean, ByVal calculateByFullTotal As Boolean,
+                         ByVal sortByValueTotal As String, ByVal chartSize As String, ByVal includePercentsAndTotal As Boolean, ByVal barChartColor As String)
+        Throw New NotImplementedException("Charts: bar and pie chart controls and the chart window")
+    End Sub
+
+    Friend Function CreateBitmapFromPanel(ByVal topOffset As Integer) As Bitmap
+        Throw New NotImplementedException("Charts: bar and pie chart controls and the chart window")
+    End Function
+
+    Friend Sub CloseControl()
+        Throw New NotImplementedException("Charts: bar and pie chart controls and the chart window")
+    End Sub
+
+End Class

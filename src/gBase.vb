@@ -1,0 +1,122 @@
+''' <summary>
+''' The framework's shared services: system tables and settings, security, lookups, table objects
+''' and record helpers.
+''' </summary>
+Friend Module gBase
+
+    Friend _tblSysSecurity As String = "System_Security"
+    Friend _tblSysLkups As String = "System_Lookups"
+    Friend _tblSysSettings As String = "System_Settings"
+    Friend _tblSysReports As String = "System_Reports"
+    Friend _tblSysAttachments As String = "System_Attachments"
+    Friend Const LKUP_FILLIST As String = "FILLIST"
+
+    Friend UserName As String = Environment.UserName
+
+    Friend Function ReadSystemSetting(ByVal key As String) As String
+        Throw New NotImplementedException("Database: new and open SQLite databases, tables from the table designs, recent list, backups")
+    End Function
+
+    Friend Function SaveSystemSetting(ByVal key As String, ByVal value As String, Optional ByVal b1 As Boolean = False, Optional ByVal s As String = "", Optional ByVal b2 As Boolean = False) As Boolean
+        Throw New NotImplementedException("Database: new and open SQLite databases, tables from the table designs, recent list, backups")
+    End Function
+
+    Friend Function AppAllTables(ByVal includeViews As Boolean) As String
+        Throw New NotImplementedException("Database: new and open SQLite databases, tables from the table designs, recent list, backups")
+    End Function
+
+    Friend Function UserIsAdmin() As Boolean
+        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+    End Function
+
+    Friend Function SecurityEnabled() As Boolean
+        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+    End Function
+
+    Friend Function SecurityWindowsLoginEnabled() As Boolean
+        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+    End Function
+
+    Friend Function UserAccessByTable(ByVal b1 As Boolean, ByVal b2 As Boolean, ByVal canView As Boolean, ByVal tableName As String, ByVal s As String) As Boolean
+        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+    End Function
+
+    Friend Function SecurityFilterByUserKey(ByVal tableName As String) As String
+        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+    End Function
+
+    Friend Function SysLookupsCustomSetting(ByVal lookupType As String, ByVal tableName As String, ByVal fieldName As String) As ArrayList
+        Throw New NotImplementedException("Field rules: calculations, validation, auto-numbers, duplicates, drop-down lists and custom labels")
+    End Function
+
+    Friend Function SysSaveCustomSetting(ByVal lookupType As String, ByVal tableName As String, ByVal fieldName As String, ByVal dependencyList As String, ByVal values As ArrayList) As Boolean
+        Throw New NotImplementedException("Field rules: calculations, validation, auto-numbers, duplicates, drop-down lists and custom labels")
+    End Function
+
+    Friend Sub ReadCustomOptions(ByRef labels As String, ByRef visible As String, ByVal fldNames As String, ByVal tableName As String, ByVal sectionTag As String)
+        Throw New NotImplementedException("Field rules: calculations, validation, auto-numbers, duplicates, drop-down lists and custom labels")
+    End Sub
+
+    Friend Function ValidateInput(ByRef dRow As DataRow, ByVal fldNames As String, ByVal fldTypes As String, ByVal fldLabels As String,
+                                  ByVal fldFormats As String, ByVal fldLengths As String, ByVal fldRequired As String, ByVal fldCalcs As String,
+                                  ByVal fldControls As String, ByVal isNewRecord As Boolean, ByVal promptUser As Boolean) As Boolean
+        Throw New NotImplementedException("Field rules: calculations, validation, auto-numbers, duplicates, drop-down lists and custom labels")
+    End Function
+
+    Friend Function ReferenceToTableObject(ByRef added As Boolean, ByVal tableName As String) As objTbl
+        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+    End Function
+
+    Friend Function ReadKeyByNavigatorValue(ByVal tableName As String, ByVal navField As String, ByVal navValue As String, ByVal showMessages As Boolean) As String
+        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+    End Function
+
+    Friend Function ReadFieldValueByKey(ByVal tableName As String, ByVal fieldName As String, ByVal keyID As String, ByVal showMessages As Boolean) As String
+        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+    End Function
+
+    Friend Function ReadFieldList(ByVal tableName As String, ByVal fieldName As String, ByVal filter As String, ByVal sort As String, ByVal b1 As Boolean, ByVal b2 As Boolean) As ArrayList
+        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+    End Function
+
+    Friend Function AddEditRecord(ByVal keyID As String, ByVal isNew As Boolean, ByVal b1 As Boolean, ByVal b2 As Boolean, ByVal tableName As String, ByVal s1 As String, ByVal s2 As String) As String
+        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+    End Function
+
+    Friend Sub ShowColorDialog(ByRef cFlds As ctrlFlds, ByVal fieldName As String, ByVal fieldValue As String)
+        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+    End Sub
+
+    Friend Sub ShowSystemNote(ByVal page As Form, ByVal keyID As String, ByVal noteTable As String, ByVal b1 As Boolean, ByVal b2 As Boolean)
+        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+    End Sub
+
+    Friend Function ReadImageByKey(ByVal key As String) As String
+        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+    End Function
+
+    Friend Sub SaveImageByKey(ByVal key As String, ByVal filePath As String)
+        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+    End Sub
+
+    Friend Function CompanyUseDate() As String
+        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+    End Function
+
+    Friend Function ReportsEmailSubjectTemplateRead(ByVal tableName As String) As String
+        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+    End Function
+
+    Friend Function ReportsEmailFileNameTemplateRead(ByVal tableName As String) As String
+        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+    End Function
+
+    Friend Function ActiveReports(ByRef singleReports As ArrayList, ByRef reports As ArrayList, ByVal tableName As String, Optional ByVal chartReportsOnly As Boolean = False) As Boolean
+        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+    End Function
+
+    Friend Sub ShowCustomReportSettings()
+        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+    End Sub
+
+End Module
