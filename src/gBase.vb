@@ -92,31 +92,60 @@ Friend Module gBase
     End Sub
 
     Friend Function ReadImageByKey(ByVal key As String) As String
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        ' Images (company logos) are kept in System_Attachments under Table_Name System_Settings,
+        ' keyed by Record_KeyID; the stored bytes are written to a temp file whose path is returned.
+        Try
+            Dim prms As New Dictionary(Of String, Object) From {{"@key", key}}
+            Dim tbl As DataTable = gData.ReadDataTable(mData.CurrentConnectionString, "SELECT File_Name, File_Data FROM System_Attachments WHERE Table_Name = 'System_Settings' AND Record_KeyID = @key AND IsDeleted = 'No'", "", "", "", "", "", "", "", 0, False, prms)
+            If tbl IsNot Nothing AndAlso tbl.Rows.Count > 0 AndAlso TypeOf tbl.Rows(0)("File_Data") Is Byte() Then
+                Dim imgFile As String = gFiles.CreateTempDirTempFile(System.IO.Path.GetExtension(tbl.Rows(0)("File_Name").ToString), key)
+                System.IO.File.WriteAllBytes(imgFile, tbl.Rows(0)("File_Data"))
+                Return imgFile
+            End If
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, key)
+        End Try
+        Return ""
     End Function
 
     Friend Sub SaveImageByKey(ByVal key As String, ByVal filePath As String)
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        ' An empty path removes the stored image.
+        Dim prms As New Dictionary(Of String, Object) From {{"@key", key}}
+        gData.ExecuteUpdateQuery(mData.CurrentConnectionString, "DELETE FROM System_Attachments WHERE Table_Name = 'System_Settings' AND Record_KeyID = @key", False, False, prms)
+        If filePath.Length > 0 Then
+            prms.Add("@id", mData.CreateUniqueID())
+            prms.Add("@name", System.IO.Path.GetFileName(filePath))
+            prms.Add("@data", System.IO.File.ReadAllBytes(filePath))
+            prms.Add("@date", CDbl(Now.ToString("yyyyMMddHHmmss")))
+            gData.ExecuteUpdateQuery(mData.CurrentConnectionString, "INSERT INTO System_Attachments (KeyID, IsDeleted, Table_Name, Record_KeyID, File_Name, File_Data, EditDate) VALUES (@id, 'No', 'System_Settings', @key, @name, @data, @date)", False, False, prms)
+        End If
     End Sub
 
     Friend Function CompanyUseDate() As String
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        Return New objSysReports().CompanyUseDate()
     End Function
 
     Friend Function ReportsEmailSubjectTemplateRead(ByVal tableName As String) As String
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        Return New objSysReports().EmailSubjectTemplate(tableName)
     End Function
 
     Friend Function ReportsEmailFileNameTemplateRead(ByVal tableName As String) As String
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        Return New objSysReports().ReportFilenameTemplate(tableName)
     End Function
 
     Friend Function ActiveReports(ByRef singleReports As ArrayList, ByRef reports As ArrayList, ByVal tableName As String, Optional ByVal chartReportsOnly As Boolean = False) As Boolean
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        Return NewSysReports().ActiveReports(singleReports, reports, tableName, chartReportsOnly)
     End Function
 
     Friend Sub ShowCustomReportSettings()
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        NewSysReports().ShowCustomReportSettings()
     End Sub
+
+    ''' <summary>A new report catalogue object (System_Reports) with its design loaded.</summary>
+    Friend Function NewSysReports() As objSysReports
+        Dim sysRpts As New objSysReports
+        sysRpts.InitializeDesign()
+        Return sysRpts
+    End Function
 
 End Module

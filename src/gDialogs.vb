@@ -57,8 +57,41 @@ Friend Module gDialogs
         Throw New NotImplementedException("Charts: bar and pie chart controls and the chart window")
     End Function
 
+    ''' <summary>
+    ''' Lets the user pick one item: items is a DataTable (the column at displayColIdx is shown and
+    ''' returned), a pipe-delimited string or an ArrayList. Returns "" when cancelled.
+    ''' </summary>
     Friend Function ShowListBox(ByVal items As Object, ByVal selected As String, ByVal prompt As String, Optional ByVal displayColIdx As Integer = 0) As String
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        Dim texts As New List(Of String)
+        If TypeOf items Is DataTable Then
+            For Each rw As DataRow In CType(items, DataTable).Rows
+                texts.Add(rw(displayColIdx).ToString)
+            Next
+        ElseIf TypeOf items Is String Then
+            texts.AddRange(CStr(items).Split("|"c))
+        ElseIf items IsNot Nothing Then
+            For Each item As Object In items
+                texts.Add(item.ToString)
+            Next
+        End If
+        Using frm As New Form With {.Text = prompt, .Size = New Size(380, 420), .StartPosition = FormStartPosition.CenterParent,
+                                    .FormBorderStyle = FormBorderStyle.FixedDialog, .MinimizeBox = False, .MaximizeBox = False, .ShowInTaskbar = False}
+            Dim lst As New ListBox With {.Dock = DockStyle.Fill, .IntegralHeight = False}
+            lst.Items.AddRange(texts.ToArray)
+            lst.SelectedIndex = texts.IndexOf(selected)
+            Dim pnl As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .Height = 36, .FlowDirection = FlowDirection.RightToLeft}
+            Dim btnCancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel}
+            Dim btnOK As New Button With {.Text = "OK", .DialogResult = DialogResult.OK}
+            pnl.Controls.AddRange(New Control() {btnCancel, btnOK})
+            frm.Controls.Add(lst)
+            frm.Controls.Add(pnl)
+            frm.Controls.Add(New Label With {.Text = prompt, .Dock = DockStyle.Top, .Height = 24})
+            frm.AcceptButton = btnOK
+            frm.CancelButton = btnCancel
+            AddHandler lst.DoubleClick, Sub() If lst.SelectedIndex >= 0 Then frm.DialogResult = DialogResult.OK
+            If frm.ShowDialog = DialogResult.OK AndAlso lst.SelectedIndex >= 0 Then Return lst.SelectedItem.ToString
+        End Using
+        Return ""
     End Function
 
 End Module

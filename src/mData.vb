@@ -121,11 +121,27 @@ Friend Module mData
 
     Friend Function ShowQueryBuilder(ByRef query As String, ByRef calcQuery As String, ByRef groupQuery As String, ByVal dbType As String,
                                      ByRef keyField As String, ByVal connStr As String) As Boolean
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print, utilities and report settings")
+        Dim frm As New dlgQueryBuilder
+        Return frm.ShowQueryBuilder(query, calcQuery, groupQuery, dbType, keyField, connStr)
     End Function
 
+    ''' <summary>
+    ''' Asks for the value of each @PROMPT(question) in the query and puts the answer in its place
+    ''' (single quotes doubled). An empty answer cancels: the query becomes "CANCELLED" and False is
+    ''' returned. A query without prompts passes unchanged.
+    ''' </summary>
     Friend Function ShowQueryPrompt(ByRef query As String, ByVal connStr As String, ByVal keyID As String) As Boolean
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print, utilities and report settings")
+        Dim m As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(query, "@PROMPT\(([^)]*)\)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Do While m.Success
+            Dim answer As String = InputBox(m.Groups(1).Value, "Report Query")
+            If answer.Length = 0 Then
+                query = "CANCELLED"
+                Return False
+            End If
+            query = query.Replace(m.Value, answer.Replace("'", "''"))
+            m = System.Text.RegularExpressions.Regex.Match(query, "@PROMPT\(([^)]*)\)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Loop
+        Return True
     End Function
 
     Friend Sub PromptUserToUpdateServerInfo(ByVal showMessages As Boolean)
