@@ -132,4 +132,129 @@ Friend Module mData
         Throw New NotImplementedException("Setup Wizard: every tab of dlgSetup works")
     End Sub
 
+    ''' <summary>The system tables without a table class: name, pipe-delimited columns and their types.</summary>
+    Private Function FixedSystemTables() As String()()
+        Return New String()() {
+            New String() {gBase._tblSysSettings, "KeyID|Setting_Key|Setting_Value", "VARCHAR|VARCHAR|TEXT"},
+            New String() {gApp.StickyNoteTable, "KeyID|IsDeleted|Table_Name|Record_KeyID|Note_Text|EditDate", "VARCHAR|VARCHAR|VARCHAR|VARCHAR|TEXT|NUMERIC"},
+            New String() {gBase._tblSysAttachments, "KeyID|IsDeleted|Table_Name|Record_KeyID|File_Name|File_Data|EditDate", "VARCHAR|VARCHAR|VARCHAR|VARCHAR|VARCHAR|IMAGE|NUMERIC"}}
+    End Function
+
+    ''' <summary>
+    ''' Every table a database of this program holds: the tables with a table class, then the
+    ''' fixed system tables.
+    ''' </summary>
+    Friend Function AllDatabaseTableNames() As List(Of String)
+        Dim names As List(Of String) = gBase.AppTableNames()
+        For Each t As String() In FixedSystemTables()
+            names.Add(t(0))
+        Next
+        Return names
+    End Function
+
+    ''' <summary>
+    ''' The column names and types of a table class's design, as InitializeDesign sets them. Custom
+    ''' options are switched off first: they change labels only, and belong to an open database.
+    ''' Should InitializeDesign stop early (it logs the error), the class's own design strings are
+    ''' read instead. False for a table without a class.
+    ''' </summary>
+    Friend Function ReadTableDesign(ByVal tableName As String, ByRef fldNames As String, ByRef fldTypes As String) As Boolean
+        Const flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+        fldNames = "" : fldTypes = ""
+        Dim obj As objTbl = gBase.CreateTableObject(tableName)
+        If obj Is Nothing Then Return False
+        Dim fi As Reflection.FieldInfo = obj.GetType.GetField("_usingCustomOptions", flags)
+        If fi IsNot Nothing Then fi.SetValue(obj, False)
+        obj.InitializeDesign()
+        fldNames = obj._fldNames
+        fldTypes = obj._fldTypes
+        If fldNames.Length = 0 Then
+            fldNames = CStr(obj.GetType.GetField("_fldNamesEx", flags).GetValue(obj))
+            fldTypes = CStr(obj.GetType.GetField("_fldTypesEx", flags).GetValue(obj))
+        End If
+        obj.CloseTableObject()
+        Return fldNames.Length > 0
+    End Function
+
+    ''' <summary>CREATE TABLE for the pipe-delimited design; KeyID is the primary key.</summary>
+    Private Function CreateTableSql(ByVal tableName As String, ByVal fldNames As String, ByVal fldTypes As String) As String
+        Dim names() As String = fldNames.Split("|"c)
+        Dim types() As String = fldTypes.Split("|"c)
+        Dim cols As New List(Of String)
+        Dim seen As New List(Of String)
+        For i As Integer = 0 To names.GetUpperBound(0)
+            If names(i).Length = 0 OrElse seen.Contains(names(i)) Then Continue For
+            seen.Add(names(i))
+            Dim t As String = If(i <= types.GetUpperBound(0), types(i), FLDTYPE_VARCHAR)
+            cols.Add("[" & names(i) & "] " & SQLiteColumnType(t) & If(names(i) = "KeyID", " PRIMARY KEY", ""))
+        Next
+        Return "CREATE TABLE [" & tableName & "] (" & String.Join(", ", cols) & ")"
+    End Function
+
+    ''' <summary>
+    ''' Creates a new SQLite database file (.sdb) holding every table of the program: one per table
+    ''' class, built from its design (_fldNames/_fldTypes), and the fixed system tables. Then the
+    ''' shipped default reports are restored into System_Reports. The current database stays as it
+    ''' was; open the new one with OpenDatabase. An existing file is never overwritten.
+    ''' Column types: VARCHAR and TEXT become TEXT, INT INTEGER, NUMERIC REAL, IMAGE BLOB, and
+    ''' DATETIME becomes TEXT holding the ISO form "yyyy-MM-dd HH:mm:ss" (or "yyyy-MM-dd"), so that
+    ''' SQLite's text comparison and ORDER BY order dates correctly: dates are written in that form.
+    ''' </summary>
+    Friend Function CreateNewDatabase(ByVal path As String) As Boolean
+        Dim created As Boolean = False
+        Try
+            If String.IsNullOrEmpty(path) OrElse System.IO.File.Exists(path) Then
+                gLogs.WriteErrorLog("CreateNewDatabase: no file name, or the file exists already (" & path & ")", "", False)
+                Return False
+            End If
+            Dim folder As String = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(path))
+            If Not System.IO.Directory.Exists(folder) Then System.IO.Directory.CreateDirectory(folder)
+
+            Dim statements As New List(Of String)
+            For Each tableName As String In gBase.AppTableNames()
+                Dim fldNames As String = "", fldTypes As String = ""
+                If Not ReadTableDesign(tableName, fldNames, fldTypes) Then Throw New InvalidOperationException("No design for table " & tableName)
+                statements.Add(CreateTableSql(tableName, fldNames, fldTypes))
+            Next
+            For Each t As String() In FixedSystemTables()
+                statements.Add(CreateTableSql(t(0), t(1), t(2)))
+            Next
+
+            SQLiteConnection.CreateFile(path)
+            Using cn As New SQLiteConnection(SQLiteConnectionString(path))
+                cn.Open()
+                Using tr As SQLiteTransaction = cn.BeginTransaction()
+                    For Each sql As String In statements
+                        Using cmd As New SQLiteCommand(sql, cn, tr)
+                            cmd.ExecuteNonQuery()
+                        End Using
+                    Next
+                    tr.Commit()
+                End Using
+            End Using
+            created = True
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, path)
+            Try
+                If System.IO.File.Exists(path) Then System.IO.File.Delete(path)
+            Catch
+            End Try
+        End Try
+
+        If created Then
+            ' The default reports go into the new file, which is made current only for this step.
+            ' A failure here leaves a working database without reports, so it is only logged.
+            Dim previous As String = _currentDatabase
+            Try
+                _currentDatabase = path
+                gResource.RestoreTableData(gBase._tblSysReports)
+            Catch ex As Exception
+                gLogs.WriteToLog(ex, False, "Default reports were not restored into " & path)
+            Finally
+                _currentDatabase = previous
+            End Try
+        End If
+        Return created
+    End Function
+
 End Module
