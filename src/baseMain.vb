@@ -53,12 +53,52 @@ Friend Class baseMain
         End If
     End Sub
 
+    ''' <summary>
+    ''' Lets the user open a database from the recent list, browse for one or create a new one
+    ''' (dlgOpenDatabase). When one opened, the open table objects of the previous database are
+    ''' closed and _curDatabase and _isLoggedIn follow the new one; a cancel changes nothing.
+    ''' </summary>
     Friend Sub OpenDBFromList()
-        Throw New NotImplementedException("Database: new and open SQLite databases, tables from the table designs, recent list, backups")
+        Try
+            Dim previous As String = mData.CurrentDatabase
+            Dim opened As Boolean = False
+            Using dlg As New dlgOpenDatabase
+                opened = dlg.ShowOpenDatabase()
+            End Using
+            If opened Then
+                If previous.Length > 0 AndAlso previous <> mData.CurrentDatabase Then
+                    Try
+                        gApp.CloseAllAppObjects(False)
+                    Catch ex As Exception
+                        gLogs.WriteToLog(ex, False, "")
+                    End Try
+                End If
+                _isLoggedIn = True
+            End If
+            _curDatabase = mData.CurrentDatabase
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
+        End Try
     End Sub
 
+    ''' <summary>
+    ''' Copies the open database file into the backup folder chosen in the preferences, or into
+    ''' the cloud stand-in folder, as "name_yyyy-MM-dd_HHmmss.sdb". Nothing happens when there is
+    ''' no open database or no folder is chosen.
+    ''' </summary>
     Friend Sub BackupDatabase(ByVal toCloud As Boolean, ByVal showMessages As Boolean)
-        Throw New NotImplementedException("Database: new and open SQLite databases, tables from the table designs, recent list, backups")
+        Try
+            Dim dbPath As String = mData.CurrentDatabase
+            Dim folder As String = mData.BackupFolder(toCloud)
+            If dbPath.Length = 0 OrElse folder.Length = 0 OrElse Not System.IO.File.Exists(dbPath) Then Exit Sub
+            If Not System.IO.Directory.Exists(folder) Then System.IO.Directory.CreateDirectory(folder)
+            Dim copyPath As String = System.IO.Path.Combine(folder, System.IO.Path.GetFileNameWithoutExtension(dbPath) & "_" &
+                                                            Now.ToString("yyyy-MM-dd_HHmmss") & System.IO.Path.GetExtension(dbPath))
+            System.IO.File.Copy(dbPath, copyPath, True)
+            If showMessages Then MessageBox.Show("The database was copied to" & vbCrLf & copyPath, "Backup", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, showMessages, "")
+        End Try
     End Sub
 
     Friend Sub SetBaseSecurity(ByVal securityExceptions As String)

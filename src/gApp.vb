@@ -78,12 +78,30 @@ Friend Module gApp
         Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
     End Sub
 
+    ''' <summary>
+    ''' Opens the last database (preferences "Database", "LastDatabase") when it is still a valid
+    ''' database of this program. True when it opened; False asks the main window to let the user
+    ''' choose one (OpenDBFromList).
+    ''' </summary>
     Friend Function ApplicationOpen() As Boolean
-        Throw New NotImplementedException("Database: new and open SQLite databases, tables from the table designs, recent list, backups")
+        Try
+            Dim lastDb As String = gPrefs.UserPrefRead("Database", "LastDatabase")
+            If lastDb.Length = 0 OrElse Not System.IO.File.Exists(lastDb) Then Return False
+            Return mData.OpenDatabase(lastDb, False)
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, "")
+            Return False
+        End Try
     End Function
 
+    ''' <summary>Closes the open table objects before the main window closes; never refuses.</summary>
     Friend Function ApplicationClose() As Boolean
-        Throw New NotImplementedException("Database: new and open SQLite databases, tables from the table designs, recent list, backups")
+        Try
+            CloseAllAppObjects(False)
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, "")
+        End Try
+        Return True
     End Function
 
     Friend Sub CloseAppObject(ByVal tableName As String)
