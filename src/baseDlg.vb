@@ -11,7 +11,7 @@ Friend Class baseDlg
 
     ''' <summary>Opens a table's page; the same page OpenTablePage opens.</summary>
     Friend Sub OpenNextPage(ByVal tableName As String, ByVal keyID As String, ByVal showModal As Boolean, ByVal filter As String)
-        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+        gBase.OpenTablePageByName(tableName, keyID, showModal, filter)
     End Sub
 
 End Class

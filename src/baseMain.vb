@@ -70,7 +70,7 @@ Friend Class baseMain
     End Sub
 
     Friend Sub OpenTablePage(ByVal tableName As String, ByVal showModal As Boolean)
-        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+        gBase.OpenTablePageByName(tableName, "", showModal, "")
     End Sub
 
 End Class

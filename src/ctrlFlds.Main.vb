@@ -58,8 +58,8 @@ Partial Class ctrlFlds
             Dim required() As String = tbl._fldRequired.Split("|"c)
             Dim types() As String = tbl._fldTypes.Split("|"c)
 
-            ' Rows of visible fields. "N+" puts the field and the next N on one row, "+N" joins the
-            ' row before; column 2 starts at _column2Field, column 1 restarts (below both) at
+            ' Rows of visible fields. "N+" (or "+N") puts the field and the next N on one row;
+            ' column 2 starts at _column2Field, column 1 restarts (below both) at
             ' _restartColumn1Field (column 3 here).
             Dim rows As New List(Of List(Of Integer))
             Dim rowCols As New List(Of Integer)
@@ -70,9 +70,9 @@ Partial Class ctrlFlds
             Dim section As String = ""
             For i As Integer = 0 To names.GetUpperBound(0)
                 Dim grp As String = Part(groups, i)
-                groupOf(i) = If(i > 0 AndAlso (joinNext > 0 OrElse grp.StartsWith("+")), groupOf(i - 1), i)
+                groupOf(i) = If(i > 0 AndAlso joinNext > 0, groupOf(i - 1), i)
                 If joinNext > 0 Then joinNext -= 1
-                If grp.EndsWith("+") AndAlso IsNumeric(grp.TrimEnd("+"c)) Then joinNext = CInt(grp.TrimEnd("+"c))
+                If grp.Contains("+") AndAlso IsNumeric(grp.Replace("+", "").Replace("g", "")) Then joinNext = CInt(grp.Replace("+", "").Replace("g", ""))
                 If names(i).Length > 0 AndAlso names(i) = tbl._column2Field Then col = 2
                 If names(i).Length > 0 AndAlso names(i) = tbl._restartColumn1Field Then col = 3
                 If Part(sections, i).Length > 0 Then section = Part(sections, i).Split(New String() {"-@"}, StringSplitOptions.None)(0)

@@ -31,10 +31,7 @@ Friend Class fPage
         Me.StartPosition = FormStartPosition.CenterScreen
         Me.KeyPreview = True
         Me.ShowInTaskbar = Not isDialog
-        Try
-            Me.Icon = fMain.Icon
-        Catch
-        End Try
+        If Application.OpenForms.Count > 0 Then Me.Icon = Application.OpenForms(0).Icon
 
         _split = New SplitContainer With {.Dock = DockStyle.Fill, .FixedPanel = FixedPanel.Panel1}
         ctrlGrid = New ctrlGridSimple With {.Dock = DockStyle.Fill}

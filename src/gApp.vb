@@ -87,11 +87,23 @@ Friend Module gApp
     End Function
 
     Friend Sub CloseAppObject(ByVal tableName As String)
-        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+        Dim obj As objTbl = Nothing
+        If Not gBase._appObjects.TryGetValue(tableName, obj) Then Exit Sub
+        gBase._appObjects.Remove(tableName)
+        Try
+            If obj._fPage IsNot Nothing AndAlso Not obj._fPage.IsDisposed Then obj._fPage.Close()
+            obj.CloseTableObject()
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, tableName)
+        End Try
+        obj._fPage = Nothing
+        obj._cFlds = Nothing
     End Sub
 
     Friend Sub CloseAllAppObjects(Optional ByVal promptUser As Boolean = False)
-        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+        For Each tableName As String In New List(Of String)(gBase._appObjects.Keys)
+            CloseAppObject(tableName)
+        Next
     End Sub
 
 End Module

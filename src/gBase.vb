@@ -178,32 +178,113 @@ Friend Module gBase
         Throw New NotImplementedException("Field rules: calculations, validation, auto-numbers, duplicates, drop-down lists and custom labels")
     End Function
 
+    ''' <summary>
+    ''' The table's object, created once (CreateTableObject) and kept until gApp.CloseAppObject;
+    ''' added is True when it was created by this call.
+    ''' </summary>
     Friend Function ReferenceToTableObject(ByRef added As Boolean, ByVal tableName As String) As objTbl
-        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+        added = False
+        Try
+            Dim obj As objTbl = Nothing
+            If _appObjects.TryGetValue(tableName, obj) Then Return obj
+            obj = CreateTableObject(tableName)
+            If obj IsNot Nothing Then
+                _appObjects(tableName) = obj
+                added = True
+            End If
+            Return obj
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
+            Return Nothing
+        End Try
     End Function
 
+    ''' <summary>KeyID of the active record whose navigator field holds the value; "" if none.</summary>
     Friend Function ReadKeyByNavigatorValue(ByVal tableName As String, ByVal navField As String, ByVal navValue As String, ByVal showMessages As Boolean) As String
-        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+        Dim prms As New Dictionary(Of String, Object) From {{"@v", If(navValue, "")}}
+        Dim tbl As DataTable = gData.ReadDataTable(mData.CurrentConnectionString, "SELECT KeyID FROM " & tableName & " WHERE [" & navField & "] = @v AND " & mData.FILTER_ACTIVE,
+                                                   "", "", "", "", "", "", "", 1, showMessages, prms)
+        If tbl Is Nothing OrElse tbl.Rows.Count = 0 Then Return ""
+        Return tbl.Rows(0)(0).ToString
     End Function
 
+    ''' <summary>The field's value in the record with this KeyID, as text; "" if none.</summary>
     Friend Function ReadFieldValueByKey(ByVal tableName As String, ByVal fieldName As String, ByVal keyID As String, ByVal showMessages As Boolean) As String
-        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+        Dim prms As New Dictionary(Of String, Object) From {{"@k", If(keyID, "")}}
+        Dim tbl As DataTable = gData.ReadDataTable(mData.CurrentConnectionString, "SELECT [" & fieldName & "] FROM " & tableName & " WHERE KeyID = @k",
+                                                   "", "", "", "", "", "", "", 0, showMessages, prms)
+        If tbl Is Nothing OrElse tbl.Rows.Count = 0 OrElse tbl.Rows(0)(0) Is DBNull.Value Then Return ""
+        Return tbl.Rows(0)(0).ToString
     End Function
 
+    ''' <summary>The field's distinct non-empty values in the rows matching the filter (sorted by the value unless a sort is given).</summary>
     Friend Function ReadFieldList(ByVal tableName As String, ByVal fieldName As String, ByVal filter As String, ByVal sort As String, ByVal b1 As Boolean, ByVal b2 As Boolean) As ArrayList
-        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+        Dim items As New ArrayList
+        Dim sql As String = "SELECT DISTINCT [" & fieldName & "] FROM " & tableName & " WHERE [" & fieldName & "] IS NOT NULL AND [" & fieldName & "] <> ''" &
+                            If(String.IsNullOrEmpty(filter), "", " AND (" & filter & ")") &
+                            " ORDER BY " & If(String.IsNullOrEmpty(sort), "[" & fieldName & "] COLLATE NOCASE", sort)
+        Dim tbl As DataTable = gData.ReadDataTable(mData.CurrentConnectionString, sql, "", "", "", "", "", "", "", 0, False)
+        If tbl IsNot Nothing Then
+            For Each rw As DataRow In tbl.Rows
+                items.Add(rw(0).ToString)
+            Next
+        End If
+        Return items
     End Function
 
+    ''' <summary>
+    ''' Opens a record of another table (a new one when isNew or keyID is "") in a page dialog;
+    ''' returns its navigator value once saved, "" when cancelled.
+    ''' </summary>
     Friend Function AddEditRecord(ByVal keyID As String, ByVal isNew As Boolean, ByVal b1 As Boolean, ByVal b2 As Boolean, ByVal tableName As String, ByVal s1 As String, ByVal s2 As String) As String
-        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+        Try
+            Dim obj As objTbl = CreateTableObject(tableName)
+            If obj Is Nothing Then Return ""
+            obj.InitializeDesign()
+            Using page As New fPage(obj, True)
+                If isNew OrElse String.IsNullOrEmpty(keyID) OrElse Not page.ShowRecord(keyID) Then page.NewRecord()
+                If page.ShowDialog() = DialogResult.OK Then Return page.SavedNavigatorValue
+            End Using
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
+        End Try
+        Return ""
     End Function
 
+    ''' <summary>Lets the user pick a colour for the field (held as ARGB text) and shows the field in it.</summary>
     Friend Sub ShowColorDialog(ByRef cFlds As ctrlFlds, ByVal fieldName As String, ByVal fieldValue As String)
-        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+        Try
+            Dim start As Color = Color.Black
+            Dim argb As Integer
+            If Integer.TryParse(If(fieldValue, ""), argb) Then start = Color.FromArgb(argb)
+            Dim chosen As Color = gDialogs.ShowColorDialog(start, True)
+            If chosen.ToArgb = start.ToArgb AndAlso String.IsNullOrEmpty(fieldValue) Then Exit Sub
+            cFlds.SetFieldValue(chosen.ToArgb.ToString, fieldName)
+            cFlds.SetFieldTextColor(chosen, fieldName, False)
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
+        End Try
     End Sub
 
+    ''' <summary>
+    ''' Opens the sticky note of a record (kept in the note table by the page's table name and the
+    ''' record's key); the note is saved when its window closes.
+    ''' </summary>
     Friend Sub ShowSystemNote(ByVal page As Form, ByVal keyID As String, ByVal noteTable As String, ByVal b1 As Boolean, ByVal b2 As Boolean)
-        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+        Try
+            Dim pg As fPage = TryCast(page, fPage)
+            Dim tableName As String = If(pg IsNot Nothing, pg.TableObject._tableName, "")
+            Dim frm As New Form With {.Text = "Sticky Note", .Size = New Size(380, 300), .StartPosition = FormStartPosition.CenterParent,
+                                      .FormBorderStyle = FormBorderStyle.SizableToolWindow, .ShowInTaskbar = False}
+            Dim txt As New TextBox With {.Multiline = True, .Dock = DockStyle.Fill, .ScrollBars = ScrollBars.Vertical,
+                                         .BackColor = Color.LightYellow, .Text = ReadSystemNote(noteTable, tableName, keyID)}
+            txt.Select(txt.TextLength, 0)
+            frm.Controls.Add(txt)
+            AddHandler frm.FormClosing, Sub(s As Object, e As FormClosingEventArgs) SaveSystemNote(noteTable, tableName, keyID, txt.Text)
+            If page IsNot Nothing Then frm.Show(page) Else frm.Show()
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
+        End Try
     End Sub
 
     Friend Function ReadImageByKey(ByVal key As String) As String
@@ -301,6 +382,73 @@ Friend Module gBase
     Friend Function AppTableNames() As List(Of String)
         Return New List(Of String) From {gApp._tblContacts, gApp._tblContactNotes, gApp._tblAppraisals, gApp._tblAppraisalItems,
                                          _tblSysReports, _tblSysLkups, _tblSysSecurity}
+    End Function
+
+    ''' <summary>The table objects in use, by table name (ReferenceToTableObject; gApp.CloseAppObject drops them).</summary>
+    Friend _appObjects As New Dictionary(Of String, objTbl)(StringComparer.OrdinalIgnoreCase)
+
+    ''' <summary>
+    ''' Opens the table's page (OpenTablePage and OpenNextPage): on the record keyID ("" = a new
+    ''' record), its list limited by filter; with parentKeyID, as the child page of that parent
+    ''' record (its rows only, new rows get the parent's key).
+    ''' </summary>
+    Friend Function OpenTablePageByName(ByVal tableName As String, ByVal keyID As String, ByVal showModal As Boolean, ByVal filter As String, Optional ByVal parentKeyID As String = "") As fPage
+        Try
+            If mData.CurrentDatabase.Length = 0 Then
+                MessageBox.Show("Open a database first.", tableName.Replace("_", " "), MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Return Nothing
+            End If
+            Dim added As Boolean = False
+            Dim obj As objTbl = ReferenceToTableObject(added, tableName)
+            If obj Is Nothing Then Return Nothing
+            obj.InitializeDesign()
+            obj._parentRecordKeyID = If(parentKeyID, "")
+            obj._userFilter = If(filter, "")
+            If obj._parentRecordKeyID.Length > 0 Then obj._userFilter = obj._parentKeyFld & " = '" & parentKeyID.Replace("'", "''") & "'"
+            Return OpenPageForObject(obj, If(keyID, ""), showModal)
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>Shows the object's page (made when it has none) on the record keyID ("" = a new record).</summary>
+    Friend Function OpenPageForObject(ByVal obj As objTbl, ByVal keyID As String, ByVal showModal As Boolean) As fPage
+        Dim page As fPage = TryCast(obj._fPage, fPage)
+        If page Is Nothing OrElse page.IsDisposed Then
+            page = New fPage(obj)
+        Else
+            page.ReloadGrid()
+        End If
+        If keyID.Length = 0 OrElse Not page.ShowRecord(keyID) Then page.NewRecord()
+        If page.Visible Then
+            page.Activate()
+        ElseIf showModal Then
+            page.ShowDialog()
+        Else
+            page.Show()
+        End If
+        Return page
+    End Function
+
+    ''' <summary>The text of a record's sticky note ("" when it has none).</summary>
+    Friend Function ReadSystemNote(ByVal noteTable As String, ByVal tableName As String, ByVal recordKeyID As String) As String
+        Dim prms As New Dictionary(Of String, Object) From {{"@t", tableName}, {"@k", If(recordKeyID, "")}}
+        Dim tbl As DataTable = gData.ReadDataTable(mData.CurrentConnectionString, "SELECT Note_Text FROM " & noteTable &
+                                                   " WHERE Table_Name = @t AND Record_KeyID = @k AND " & mData.FILTER_ACTIVE, "", "", "", "", "", "", "", 1, False, prms)
+        If tbl Is Nothing OrElse tbl.Rows.Count = 0 Then Return ""
+        Return tbl.Rows(0)(0).ToString
+    End Function
+
+    ''' <summary>Stores the text of a record's sticky note (updates its note or adds one).</summary>
+    Friend Function SaveSystemNote(ByVal noteTable As String, ByVal tableName As String, ByVal recordKeyID As String, ByVal noteText As String) As Boolean
+        Dim conn As String = mData.CurrentConnectionString
+        Dim prms As New Dictionary(Of String, Object) From {{"@t", tableName}, {"@k", If(recordKeyID, "")}, {"@n", If(noteText, "")},
+                                                            {"@d", Now.ToString(gCalcs.DATE_STORE_FORMAT, Globalization.CultureInfo.InvariantCulture)},
+                                                            {"@id", mData.CreateUniqueID()}}
+        Dim n As Integer = gData.ExecuteUpdateQuery(conn, "UPDATE " & noteTable & " SET Note_Text = @n, EditDate = @d WHERE Table_Name = @t AND Record_KeyID = @k AND " & mData.FILTER_ACTIVE, False, False, prms)
+        If n = 0 Then n = gData.ExecuteUpdateQuery(conn, "INSERT INTO " & noteTable & " (KeyID, IsDeleted, Table_Name, Record_KeyID, Note_Text, EditDate) VALUES (@id, 'No', @t, @k, @n, @d)", False, False, prms)
+        Return n > 0
     End Function
 
 End Module
