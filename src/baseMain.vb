@@ -21,6 +21,8 @@ Friend Class baseMain
     End Sub
 
     Private Sub baseMain_Load(sender As Object, e As EventArgs) Handles Me.Load
+        ' The backup-on-close choices come from the saved preferences.
+        PreferencesUpdated()
         OpenPage()
     End Sub
 
@@ -61,16 +63,57 @@ Friend Class baseMain
         Throw New NotImplementedException("Database: new and open SQLite databases, tables from the table designs, recent list, backups")
     End Sub
 
+    ''' <summary>
+    ''' The security pass over the window: every button ("btn..." control) not named in the
+    ''' pipe-delimited exceptions is enabled only while a user is logged in. Refreshes
+    ''' _userIsAdmin and shows the logged-in user's name.
+    ''' </summary>
     Friend Sub SetBaseSecurity(ByVal securityExceptions As String)
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+        Try
+            Dim exceptions As New List(Of String)(securityExceptions.Split("|"c))
+            _userIsAdmin = _isLoggedIn AndAlso gBase.UserIsAdmin()
+            For Each ctrl As Control In Me.Controls
+                If ctrl.Name.StartsWith("btn") AndAlso Not exceptions.Contains(ctrl.Name) Then ctrl.Enabled = _isLoggedIn
+            Next
+            If _isLoggedIn Then ShowLoginName(gBase.UserName)
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, "")
+        End Try
     End Sub
 
+    ''' <summary>
+    ''' Applies the preferences: the back colour and grid colours to the other open windows, and
+    ''' the backup-on-close choices to _backupToFolder/_backupToCloud.
+    ''' </summary>
     Friend Sub PreferencesUpdated()
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+        Try
+            _backupToFolder = (gPrefs.UserPrefRead("Backup", "BackupToFolder") = "Yes")
+            _backupToCloud = (gPrefs.UserPrefRead("Backup", "BackupToCloud") = "Yes")
+            For Each frm As Form In Application.OpenForms
+                ' The main window's own colour is its skin's transparency key, so it stays.
+                If frm Is Me Then Continue For
+                If TypeOf frm Is baseDlg Then DirectCast(frm, baseDlg)._backcolorDark = gPrefs.PrefFormBackColor
+                frm.BackColor = gPrefs.PrefFormBackColor
+                ApplyGridColors(frm)
+            Next
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, "")
+        End Try
     End Sub
 
     Friend Sub OpenTablePage(ByVal tableName As String, ByVal showModal As Boolean)
         Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+    End Sub
+
+    ''' <summary>Gives every grid inside the control the preferred background and selection colours.</summary>
+    Private Sub ApplyGridColors(ByVal parent As Control)
+        For Each ctrl As Control In parent.Controls
+            If TypeOf ctrl Is DataGridView Then
+                DirectCast(ctrl, DataGridView).BackgroundColor = gPrefs.PrefFormBackColor
+                DirectCast(ctrl, DataGridView).DefaultCellStyle.SelectionBackColor = gPrefs.PrefGridSelectionColor
+            End If
+            ApplyGridColors(ctrl)
+        Next
     End Sub
 
 End Class

@@ -57,7 +57,7 @@ Friend Class ctrlMainNote
         RaiseEvent _FontStyleChanged()
     End Sub
 
-    Private Sub txtNote_LostFocus(sender As Object, e As System.EventArgs)
+    Private Sub txtNote_LostFocus(sender As Object, e As System.EventArgs) Handles txtNote.LostFocus
         SaveStickyNote()
     End Sub
 

@@ -58,24 +58,32 @@ Friend Module gApp
 
     Friend ReadOnly Property IsTrialVersion As Boolean
         Get
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+            ' No licence can be registered here, so the program is a trial until the days run out.
+            Return TrialDaysRemaining > 0
         End Get
     End Property
 
     Friend ReadOnly Property TrialDaysRemaining As Integer
         Get
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+            Dim daysUsed As Double = (Today - TrialStartDate()).TotalDays
+            Return CInt(Math.Max(0, Math.Min(TRIAL_DAYS, TRIAL_DAYS - daysUsed)))
         End Get
     End Property
 
     Friend ReadOnly Property IsExpiredVersion As Boolean
         Get
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+            Return TrialDaysRemaining <= 0
         End Get
     End Property
 
+    ''' <summary>Asks for a licence key and sends it to the licence server (see RegisterLicenseKey).</summary>
     Friend Sub RegisterLicense()
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+        Try
+            Dim key As String = InputBox("Enter the licence key you received with your purchase.", "Register License", "").Trim
+            If key.Length > 0 Then RegisterLicenseKey(key, True)
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
+        End Try
     End Sub
 
     Friend Function ApplicationOpen() As Boolean
@@ -93,5 +101,51 @@ Friend Module gApp
     Friend Sub CloseAllAppObjects(Optional ByVal promptUser As Boolean = False)
         Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
     End Sub
+
+    ''' <summary>Length of the trial in days, counted from the first-run date.</summary>
+    Private Const TRIAL_DAYS As Integer = 30
+
+    ''' <summary>Address of the licence server (config setting; points at this machine).</summary>
+    Friend ReadOnly Property LicenseServerAddress As String
+        Get
+            Return AppSetting("LicenseServerAddress", "http://localhost/license")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The first-run date kept in the user preferences (section "License", key "FirstRunDate"),
+    ''' recorded as today the first time it is asked for. A date that cannot be read counts as long
+    ''' past, and a date in the future counts as today, so no edit lengthens the trial.
+    ''' </summary>
+    Friend Function TrialStartDate() As Date
+        Dim s As String = gPrefs.UserPrefRead("License", "FirstRunDate")
+        If s.Length = 0 Then
+            s = Today.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
+            gPrefs.UserPrefSave("License", "FirstRunDate", s)
+        End If
+        Dim firstRun As Date
+        If Not Date.TryParseExact(s, "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, firstRun) Then Return Date.MinValue
+        If firstRun > Today Then firstRun = Today
+        Return firstRun
+    End Function
+
+    ''' <summary>
+    ''' Sends the key to the licence server and, with showMessages, tells the user its answer. True
+    ''' only when the server accepts the key; the stand-in server refuses every key, so the trial
+    ''' stays.
+    ''' </summary>
+    Friend Function RegisterLicenseKey(ByVal key As String, ByVal showMessages As Boolean) As Boolean
+        Dim reply As String = ""
+        Dim accepted As Boolean = False
+        Try
+            accepted = LicenseServer.LicenseClient.ActivateKey(LicenseServerAddress, AppTitleCustom, key, reply)
+            If Not accepted AndAlso showMessages Then
+                MessageBox.Show(reply & vbCrLf & vbCrLf & "The program stays a trial version.", "Register License", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            End If
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, showMessages, "")
+        End Try
+        Return accepted
+    End Function
 
 End Module

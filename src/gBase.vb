@@ -25,24 +25,47 @@ Friend Module gBase
         Throw New NotImplementedException("Database: new and open SQLite databases, tables from the table designs, recent list, backups")
     End Function
 
+    ''' <summary>With security off every user is admin; with it on, the logged-in user's admin flag.</summary>
     Friend Function UserIsAdmin() As Boolean
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+        If Not SecurityEnabled() Then Return True
+        Return _loginIsLoggedIn AndAlso _loginIsAdmin
     End Function
 
+    ''' <summary>Security is on: setting "NetBIOS" is "Yes" (the Setup Wizard saves "1").</summary>
     Friend Function SecurityEnabled() As Boolean
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+        Return SettingIsOn("NetBIOS")
     End Function
 
+    ''' <summary>Windows login is on: setting "WinBIOS" is "Yes" (the Setup Wizard saves "1").</summary>
     Friend Function SecurityWindowsLoginEnabled() As Boolean
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+        Return SettingIsOn("WinBIOS")
     End Function
 
+    ''' <summary>
+    ''' True when the user may open the table: an admin always; otherwise the table is one of the
+    ''' names in the Table_Rights of the user's System_Security row.
+    ''' </summary>
     Friend Function UserAccessByTable(ByVal b1 As Boolean, ByVal b2 As Boolean, ByVal canView As Boolean, ByVal tableName As String, ByVal s As String) As Boolean
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+        Try
+            If UserIsAdmin() Then Return True
+            If Not _loginIsLoggedIn Then Return False
+            For Each tbl As String In _loginTableRights.Split(";"c)
+                If String.Equals(tbl.Trim, tableName, StringComparison.OrdinalIgnoreCase) Then Return True
+            Next
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, tableName)
+        End Try
+        Return False
     End Function
 
+    ''' <summary>
+    ''' The WHERE fragment that limits a table's rows for the current user: "" when the user may
+    ''' open the table (admin, security off, or the table is in the user's rights); otherwise a
+    ''' condition no row meets, so a report on that table shows nothing.
+    ''' </summary>
     Friend Function SecurityFilterByUserKey(ByVal tableName As String) As String
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+        If UserAccessByTable(False, False, True, tableName, "") Then Return ""
+        Return "1 = 0"
     End Function
 
     Friend Function SysLookupsCustomSetting(ByVal lookupType As String, ByVal tableName As String, ByVal fieldName As String) As ArrayList
@@ -118,5 +141,100 @@ Friend Module gBase
     Friend Sub ShowCustomReportSettings()
         Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
     End Sub
+
+    ' The login state: set by LoginUser/LoginCurrentUser, cleared by LogoutUser.
+    Private _loginIsLoggedIn As Boolean = False
+    Private _loginIsAdmin As Boolean = False
+    Private _loginTableRights As String = ""
+
+    ''' <summary>A per-database on/off setting: "Yes" or "1" is on.</summary>
+    Private Function SettingIsOn(ByVal key As String) As Boolean
+        Try
+            If mData.CurrentDatabase.Length = 0 Then Return False
+            Dim value As String = ReadSystemSetting(key)
+            Return value = "Yes" OrElse value = "1"
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, key)
+        End Try
+        Return False
+    End Function
+
+    ''' <summary>A user is logged in to the open database.</summary>
+    Friend Function UserIsLoggedIn() As Boolean
+        Return _loginIsLoggedIn
+    End Function
+
+    ''' <summary>Forgets the logged-in user.</summary>
+    Friend Sub LogoutUser()
+        _loginIsLoggedIn = False
+        _loginIsAdmin = False
+        _loginTableRights = ""
+    End Sub
+
+    ''' <summary>
+    ''' Checks a user against System_Security (an active row with that user name, not case-sensitive,
+    ''' and that password, case-sensitive; no password check for a Windows login) and, when found,
+    ''' logs that user in with the row's admin flag and table rights. False logs nobody in.
+    ''' </summary>
+    Friend Function LoginUser(ByVal loginName As String, ByVal password As String, ByVal windowsLogin As Boolean) As Boolean
+        LogoutUser()
+        Try
+            If mData.CurrentDatabase.Length = 0 OrElse loginName.Trim.Length = 0 Then Return False
+            Dim sql As String = "SELECT User_Name, Is_Admin, Table_Rights FROM " & _tblSysSecurity &
+                " WHERE User_Name = @user COLLATE NOCASE AND " & mData.FILTER_ACTIVE & " AND IFNULL(IsActive, 'Yes') <> 'No'"
+            Dim params As New Dictionary(Of String, Object) From {{"@user", loginName.Trim}}
+            If Not windowsLogin Then
+                sql &= " AND IFNULL(User_Password, '') = @pwd"
+                params.Add("@pwd", If(password, ""))
+            End If
+            Dim dt As DataTable = gData.ReadDataTable(mData.CurrentConnectionString, sql, "", _tblSysSecurity, "", "", "", "", "", 0, False, params)
+            If dt Is Nothing OrElse dt.Rows.Count = 0 Then Return False
+            UserName = dt.Rows(0)("User_Name").ToString
+            _loginIsAdmin = (dt.Rows(0)("Is_Admin").ToString = "Yes")
+            _loginTableRights = dt.Rows(0)("Table_Rights").ToString
+            _loginIsLoggedIn = True
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, loginName)
+        End Try
+        Return _loginIsLoggedIn
+    End Function
+
+    ''' <summary>
+    ''' The login step after a database opens. Security off (or on, but with no user yet): the OS
+    ''' user is logged in as admin. Windows login on: the OS user logs in without a password if
+    ''' System_Security holds that user. Otherwise, with showDialog, the login dialog asks for a
+    ''' user name and password. True when a user is logged in.
+    ''' </summary>
+    Friend Function LoginCurrentUser(ByVal showDialog As Boolean) As Boolean
+        LogoutUser()
+        Try
+            If mData.CurrentDatabase.Length = 0 Then Return False
+            If Not SecurityEnabled() OrElse Not SecurityHasUsers() Then
+                UserName = Environment.UserName
+                _loginIsAdmin = True
+                _loginIsLoggedIn = True
+                Return True
+            End If
+            If SecurityWindowsLoginEnabled() AndAlso LoginUser(Environment.UserName, "", True) Then Return True
+            If showDialog Then
+                Using dlg As New dlgLogin
+                    dlg.ShowLogin()
+                End Using
+            End If
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
+        End Try
+        Return _loginIsLoggedIn
+    End Function
+
+    ''' <summary>
+    ''' System_Security holds at least one active user (else nobody could log in to add one). A table
+    ''' that cannot be read counts as holding users, so the login is still asked for.
+    ''' </summary>
+    Private Function SecurityHasUsers() As Boolean
+        Dim dt As DataTable = gData.ReadDataTable(mData.CurrentConnectionString, "SELECT KeyID FROM " & _tblSysSecurity &
+                                                  " WHERE " & mData.FILTER_ACTIVE & " AND IFNULL(IsActive, 'Yes') <> 'No'", "", _tblSysSecurity, "", "", "", "", "", 1, False)
+        Return dt Is Nothing OrElse dt.Rows.Count > 0
+    End Function
 
 End Module

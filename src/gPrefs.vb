@@ -72,8 +72,16 @@ Friend Module gPrefs
         Return defaultColor
     End Function
 
+    ''' <summary>Shows the preferences dialog (modal); OK saves them. showBackup opens the backup tab.</summary>
     Friend Sub ShowPreferences(ByVal showBackup As Boolean)
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+        Try
+            Using dlg As New dlgPrefs
+                dlg.LoadPreferences(showBackup)
+                dlg.ShowDialog()
+            End Using
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
+        End Try
     End Sub
 
 End Module
