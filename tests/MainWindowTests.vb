@@ -93,6 +93,8 @@ Public Class MainWindowTests
             Dim other As New TextBox With {.Top = 250}
             host.Controls.AddRange(New Control() {note, other})
             host.Show()
+            host.Activate()
+            Application.DoEvents()
             note.InitializeControl()
             note.txtNote.Focus()
             note.txtNote.Text = "Call the insurer" & vbCrLf & "on Monday"

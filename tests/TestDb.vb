@@ -1,3 +1,7 @@
+' Tests share process-wide state (the data folder variable, the open database, the login, and
+' libgdiplus, which crashes when forms are made on two threads at once), so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Test helper: a private application-data folder for each test class, so preferences, logs and
 ''' databases of one run never meet another's.
