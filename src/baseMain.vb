@@ -75,7 +75,7 @@ Friend Class baseMain
                         gLogs.WriteToLog(ex, False, "")
                     End Try
                 End If
-                _isLoggedIn = True
+                _isLoggedIn = gBase.LoginCurrentUser(True)
             End If
             _curDatabase = mData.CurrentDatabase
         Catch ex As Exception
@@ -143,6 +143,27 @@ Friend Class baseMain
 
     Friend Sub OpenTablePage(ByVal tableName As String, ByVal showModal As Boolean)
         Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+    End Sub
+
+    ''' <summary>
+    ''' The Utilities window's New Database: asks for a file name, creates and opens the database
+    ''' (as the Open Database dialog's New button does) and logs in to it.
+    ''' </summary>
+    Friend Sub NewDatabase()
+        Try
+            Dim path As String = gDialogs.ShowSaveDialog("New Database", "SQLite Database (*.sdb)|*.sdb", "", "Company" & mData.DatabaseFileExtension)
+            If path.Length = 0 Then Exit Sub
+            If System.IO.Path.GetExtension(path).Length = 0 Then path &= mData.DatabaseFileExtension
+            Dim previous As String = mData.CurrentDatabase
+            Using dlg As New dlgOpenDatabase
+                If Not dlg.CreateAndOpen(path) Then Exit Sub
+            End Using
+            If previous.Length > 0 AndAlso previous <> mData.CurrentDatabase Then gApp.CloseAllAppObjects(False)
+            _isLoggedIn = gBase.LoginCurrentUser(True)
+            _curDatabase = mData.CurrentDatabase
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
+        End Try
     End Sub
 
     ''' <summary>Gives every grid inside the control the preferred background and selection colours.</summary>

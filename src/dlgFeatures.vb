@@ -68,6 +68,13 @@ Friend Class dlgFeatures
         RefreshMainForm(main)
     End Sub
 
+    Private Sub btnNewDB_Click(sender As Object, e As EventArgs) Handles btnNewDB.Click
+        Dim main As fMain = MainForm()
+        If main Is Nothing Then Exit Sub
+        main.NewDatabase()
+        RefreshMainForm(main)
+    End Sub
+
     ''' <summary>After a database change the main window shows the new path and login state.</summary>
     Private Sub RefreshMainForm(ByVal main As fMain)
         main.ShowCurrentPath(mData.CurrentDatabase)

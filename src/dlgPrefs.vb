@@ -55,10 +55,9 @@ Friend Class dlgPrefs
             btnGridColor.BackColor = gPrefs.PrefGridSelectionColor
             chkBackupFolder.Checked = (gPrefs.UserPrefRead("Backup", "BackupToFolder") = "Yes")
             chkBackupCloud.Checked = (gPrefs.UserPrefRead("Backup", "BackupToCloud") = "Yes")
-            txtBackupFolder.Text = gPrefs.UserPrefRead("Backup", "BackupFolder")
-            txtCloudFolder.Text = gPrefs.UserPrefRead("Backup", "CloudFolder")
+            txtBackupFolder.Text = mData.BackupFolder(False)
+            txtCloudFolder.Text = mData.BackupFolder(True)
             If txtBackupFolder.Text.Length = 0 Then txtBackupFolder.Text = System.IO.Path.Combine(gPrefs.AppDataFolder(), "Backup")
-            If txtCloudFolder.Text.Length = 0 Then txtCloudFolder.Text = System.IO.Path.Combine(gPrefs.AppDataFolder(), "Cloud")
             If showBackup Then tabPrefs.SelectedTab = tabBackup
             _isLoaded = True
         Catch ex As Exception

@@ -95,7 +95,8 @@ Friend Module gApp
         Try
             Dim lastDb As String = gPrefs.UserPrefRead("Database", "LastDatabase")
             If lastDb.Length = 0 OrElse Not System.IO.File.Exists(lastDb) Then Return False
-            Return mData.OpenDatabase(lastDb, False)
+            ' True only when the database opened and a user logged in to it.
+            Return mData.OpenDatabase(lastDb, False) AndAlso gBase.LoginCurrentUser(True)
         Catch ex As Exception
             gLogs.WriteToLog(ex, False, "")
             Return False

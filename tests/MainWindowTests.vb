@@ -2,14 +2,15 @@
 Public Class MainWindowTests
 
     ''' <summary>A new database with security on and one user, made current.</summary>
-    Private Shared Sub NewSecureDb(ByVal user As String, ByVal pwd As String, ByVal isAdmin As String, ByVal rights As String)
+    Private Shared Function NewSecureDb(ByVal user As String, ByVal pwd As String, ByVal isAdmin As String, ByVal rights As String) As String
         Dim path As String = System.IO.Path.Combine(TestDb.NewDataFolder(), "secure.sdb")
         Assert.True(mData.CreateNewDatabase(path))
         mData.SetCurrentDatabase(path)
         gBase.SaveSystemSetting("NetBIOS", "Yes")
         gData.ExecuteUpdateQuery(mData.CurrentConnectionString, "INSERT INTO System_Security (KeyID, IsActive, IsDeleted, User_Name, User_Password, Is_Admin, Table_Rights) VALUES (@k, 'Yes', 'No', @u, @p, @a, @r)",
                                  False, False, New Dictionary(Of String, Object) From {{"@k", mData.CreateUniqueID()}, {"@u", user}, {"@p", pwd}, {"@a", isAdmin}, {"@r", rights}})
-    End Sub
+        Return path
+    End Function
 
     ''' <summary>Raises a control's Click as a mouse click would.</summary>
     Private Shared Sub ClickOn(ByVal ctrl As Control)
@@ -41,10 +42,11 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub WindowsLoginNeedsNoPassword()
-        NewSecureDb(Environment.UserName, "unused", "Yes", "")
+    Public Sub StartWithWindowsLoginNeedsNoPassword()
+        gPrefs.UserPrefSave("Database", "LastDatabase", NewSecureDb(Environment.UserName, "unused", "Yes", ""))
         gBase.SaveSystemSetting("WinBIOS", "Yes")
-        Assert.True(gBase.LoginCurrentUser(False))
+        mData.SetCurrentDatabase("")
+        Assert.True(gApp.ApplicationOpen())
         Assert.True(gBase.UserIsAdmin())
     End Sub
 
