@@ -354,7 +354,7 @@ Class objAppraisal
                             parentKeyFld = _parentKeyFld
                         Case "Contacts_ID", "InsurerID"
                             parentTblName = gApp._tblContacts
-                            parentKeyFld = "Contacts_KeyID"
+                            parentKeyFld = If(fieldName = "InsurerID", "InsurerKeyID", "Contacts_KeyID")
                             parentNavFld = "Contacts_ID"
                         Case Else
                             Exit Try
@@ -395,14 +395,14 @@ Class objAppraisal
                     Dim parentTblName As String = ""
                     Dim parentKeyFld As String = ""
                     ' An empty field opens the contact editor for a new record. Otherwise the
-                    ' stored Contacts_KeyID is passed so the existing contact is edited.
+                    ' stored contact key (Contacts_KeyID or InsurerKeyID) is passed so the existing contact is edited.
                     Dim bBlankField As Boolean = fieldValue.Length = 0
                     Dim parentKeyValue As String = ""
                     Dim newParentKeyValue As String = ""
                     Select Case fieldName
                         Case "Contacts_ID", "InsurerID"
                             parentTblName = gApp._tblContacts
-                            parentKeyFld = "Contacts_KeyID"
+                            parentKeyFld = If(fieldName = "InsurerID", "InsurerKeyID", "Contacts_KeyID")
                         Case Else
                             Exit Try
                     End Select
