@@ -43,6 +43,9 @@ Friend Module gFiles
         Try
             Dim psi As System.Diagnostics.ProcessStartInfo
             If Environment.OSVersion.Platform = PlatformID.Unix OrElse Environment.OSVersion.Platform = PlatformID.MacOSX Then
+                ' A folder given with a Windows trailing "\" (as the main window's database label does)
+                ' ends in "/" here; left as it is, it would escape the closing quote.
+                If path.EndsWith("\") Then path = path.TrimEnd("\"c) & "/"
                 psi = New System.Diagnostics.ProcessStartInfo("xdg-open", """" & path.Replace("""", "\""") & """") With {.UseShellExecute = False}
             Else
                 psi = New System.Diagnostics.ProcessStartInfo(path) With {.UseShellExecute = True}
