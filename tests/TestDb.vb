@@ -1,3 +1,5 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Test helper: a private application-data folder for each test class, so preferences, logs and
 ''' databases of one run never meet another's.
