@@ -4,19 +4,8 @@ Public Class FieldRuleTests
     ''' <summary>A new current database with every table.</summary>
     Private Shared Function NewDb() As String
         Dim path As String = IO.Path.Combine(TestDb.NewDataFolder(), "rules.sdb")
+        Assert.True(mData.CreateNewDatabase(path))
         mData.SetCurrentDatabase(path)
-        Dim conn As String = mData.CurrentConnectionString
-        For Each t As objTbl In New objTbl() {New objAppraisal, New objAppraisalItems}
-            t.InitializeDesign()
-            Dim cols As New List(Of String)
-            Dim types() As String = t._fldTypes.Split("|"c)
-            Dim i As Integer = 0
-            For Each n As String In t._fldNames.Split("|"c)
-                cols.Add(n & " " & mData.SQLiteColumnType(types(i))) : i += 1
-            Next
-            gData.ExecuteUpdateQuery(conn, "CREATE TABLE " & t._tableName & " (" & String.Join(", ", cols) & ")")
-        Next
-        gData.ExecuteUpdateQuery(conn, "CREATE TABLE System_Lookups (KeyID TEXT, IsActive TEXT, IsDeleted TEXT, IsEdited TEXT, Editor TEXT, EditDate REAL, Lookup_Type TEXT, Table_Name TEXT, Field_Name TEXT, Dependency_List TEXT, Lookup_Values TEXT)")
         Return path
     End Function
 
