@@ -96,7 +96,7 @@ Friend Module gCalcs
                 Return FillTemplate(dRow, names, types, result, FillMode.DisplayText).Trim
             Case "@NUMBER2"
                 Dim expr As String = FillTemplate(dRow, names, types, arg, FillMode.Number)
-                Return Math.Round(CDbl(New DataTable().Compute(expr, "")), 2)
+                Return CDbl(Math.Round(CDec(New DataTable().Compute(expr, "")), 2, MidpointRounding.AwayFromZero))
             Case "@TEXT"
                 Return FillTemplate(dRow, names, types, arg, FillMode.DisplayText)
             Case "@LEFTDASH"

@@ -99,7 +99,7 @@ Public Class FieldRuleTests
         Dim app As objTbl = Design(New objAppraisal)
         Dim row As DataRow = NewAppraisal(app)
         row("Invoice_Amount") = 100
-        row("Payment_Received_Amount") = 33.333
+        row("Payment_Received_Amount") = 33.335
         Assert.True(app.ValidateDataRow(row, True, False))
         Assert.Equal(66.67, CDbl(row("Balance_Due_Amount")))
     End Sub
