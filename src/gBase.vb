@@ -88,22 +88,151 @@ Friend Module gBase
         Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
     End Function
 
+    ''' <summary>
+    ''' The items stored in System_Lookups for the lookup type, table and field (Lookup_Values split at
+    ''' line feeds); an empty list when none are stored or no database is open.
+    ''' </summary>
     Friend Function SysLookupsCustomSetting(ByVal lookupType As String, ByVal tableName As String, ByVal fieldName As String) As ArrayList
-        Throw New NotImplementedException("Field rules: calculations, validation, auto-numbers, duplicates, drop-down lists and custom labels")
+        Dim items As New ArrayList
+        Try
+            Dim rw As DataRow = LookupRowRead(lookupType, tableName, fieldName)
+            If rw Is Nothing Then Return items
+            Dim vals As String = rw("Lookup_Values").ToString.Replace(vbCrLf, vbLf)
+            If vals.Length > 0 Then items.AddRange(vals.Split(vbLf.ToCharArray))
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, "")
+        End Try
+        Return items
     End Function
 
+    ''' <summary>
+    ''' Stores the items (joined by line feeds) as the one System_Lookups row of the lookup type, table
+    ''' and field. A list holding only "DELETE" removes that row.
+    ''' </summary>
     Friend Function SysSaveCustomSetting(ByVal lookupType As String, ByVal tableName As String, ByVal fieldName As String, ByVal dependencyList As String, ByVal values As ArrayList) As Boolean
-        Throw New NotImplementedException("Field rules: calculations, validation, auto-numbers, duplicates, drop-down lists and custom labels")
+        Try
+            Dim conn As String = mData.CurrentConnectionString
+            If conn.Length = 0 Then Return False
+            Dim prms As New Dictionary(Of String, Object) From {{"@t", lookupType}, {"@tb", tableName}, {"@f", fieldName}}
+            If values Is Nothing OrElse (values.Count = 1 AndAlso values(0).ToString = "DELETE") Then
+                Return gData.ExecuteUpdateQuery(conn, "DELETE FROM " & _tblSysLkups & " WHERE Lookup_Type = @t AND Table_Name = @tb AND Field_Name = @f", False, False, prms) >= 0
+            End If
+            Dim items As New List(Of String)
+            For Each itm As Object In values
+                items.Add(If(itm, "").ToString)
+            Next
+            prms.Add("@d", If(dependencyList, ""))
+            prms.Add("@v", String.Join(vbLf, items))
+            prms.Add("@e", UserName)
+            prms.Add("@dt", gCalcs.EditDateNumber())
+            Dim rw As DataRow = LookupRowRead(lookupType, tableName, fieldName)
+            Dim sql As String
+            If rw Is Nothing Then
+                prms.Add("@k", mData.CreateUniqueID())
+                sql = "INSERT INTO " & _tblSysLkups & " (KeyID, IsActive, IsDeleted, IsEdited, Editor, EditDate, Lookup_Type, Table_Name, Field_Name, Dependency_List, Lookup_Values) " &
+                      "VALUES (@k, 'Yes', 'No', 'Yes', @e, @dt, @t, @tb, @f, @d, @v)"
+            Else
+                prms.Add("@k", rw("KeyID").ToString)
+                sql = "UPDATE " & _tblSysLkups & " SET IsActive = 'Yes', IsDeleted = 'No', IsEdited = 'Yes', Editor = @e, EditDate = @dt, Dependency_List = @d, Lookup_Values = @v WHERE KeyID = @k"
+            End If
+            Return gData.ExecuteUpdateQuery(conn, sql, False, False, prms) > 0
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, "")
+            Return False
+        End Try
     End Function
 
+    ''' <summary>
+    ''' Replaces the labels and visibility (pipe lists by the position of fldNames) with what the form
+    ''' editor stored for the table and section (see SaveCustomOptions). Fields the stored options do not
+    ''' name keep their design values; nothing changes when nothing is stored.
+    ''' </summary>
     Friend Sub ReadCustomOptions(ByRef labels As String, ByRef visible As String, ByVal fldNames As String, ByVal tableName As String, ByVal sectionTag As String)
-        Throw New NotImplementedException("Field rules: calculations, validation, auto-numbers, duplicates, drop-down lists and custom labels")
+        Try
+            If mData.CurrentConnectionString.Length = 0 Then Exit Sub
+            Dim rw As DataRow = LookupRowRead(LKUP_CUSTOMOPTS, tableName, If(sectionTag, ""))
+            If rw Is Nothing Then Exit Sub
+            Dim vals() As String = rw("Lookup_Values").ToString.Replace(vbCrLf, vbLf).Split(vbLf.ToCharArray)
+            Dim storedNames As New List(Of String)(rw("Dependency_List").ToString.Split("|"c))
+            Dim storedLabels() As String = vals(0).Split("|"c)
+            Dim storedVisible() As String = If(vals.Length > 1, vals(1), "").Split("|"c)
+            Dim names() As String = fldNames.Split("|"c)
+            Dim lbls As List(Of String) = PadList(labels, names.Length)
+            Dim vis As List(Of String) = PadList(visible, names.Length)
+            For i As Integer = 0 To names.GetUpperBound(0)
+                Dim j As Integer = storedNames.IndexOf(names(i))
+                If j < 0 Then Continue For
+                If j <= storedLabels.GetUpperBound(0) Then lbls(i) = storedLabels(j)
+                If j <= storedVisible.GetUpperBound(0) Then vis(i) = storedVisible(j)
+            Next
+            labels = String.Join("|", lbls)
+            visible = String.Join("|", vis)
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, "")
+        End Try
     End Sub
 
     Friend Function ValidateInput(ByRef dRow As DataRow, ByVal fldNames As String, ByVal fldTypes As String, ByVal fldLabels As String,
                                   ByVal fldFormats As String, ByVal fldLengths As String, ByVal fldRequired As String, ByVal fldCalcs As String,
                                   ByVal fldControls As String, ByVal isNewRecord As Boolean, ByVal promptUser As Boolean) As Boolean
-        Throw New NotImplementedException("Field rules: calculations, validation, auto-numbers, duplicates, drop-down lists and custom labels")
+        Try
+            Dim names() As String = fldNames.Split("|"c)
+            Dim types() As String = PadList(fldTypes.ToUpper, names.Length).ToArray
+            Dim labels() As String = PadList(fldLabels, names.Length).ToArray
+            Dim lengths() As String = PadList(fldLengths, names.Length).ToArray
+            Dim required() As String = PadList(fldRequired, names.Length).ToArray
+            ' The design's auto-number and duplicate fields come from a new object of the row's table.
+            Dim design As objTbl = Nothing
+            If dRow.Table.TableName.Length > 0 Then design = gBase.CreateTableObject(dRow.Table.TableName)
+            If design IsNot Nothing Then design.InitializeDesign()
+
+            ' Dates go in the stored form first, so the calculations and the database see one form.
+            For i As Integer = 0 To names.GetUpperBound(0)
+                If types(i) <> "DATETIME" OrElse Not dRow.Table.Columns.Contains(names(i)) Then Continue For
+                Dim v As String = dRow(names(i)).ToString.Trim
+                If v.Length > 0 AndAlso IsDate(v) AndAlso dRow.Table.Columns(names(i)).DataType Is GetType(String) Then
+                    dRow(names(i)) = CDate(v).ToString(gCalcs.DATE_STORE_FORMAT, Globalization.CultureInfo.InvariantCulture)
+                End If
+            Next
+            ' The auto-number comes before the calculations, whose templates may use it.
+            If isNewRecord AndAlso design IsNot Nothing Then RulesAssignAutoNumber(dRow, design)
+            gCalcs.ApplyCalculations(dRow, names, types, PadList(fldCalcs, names.Length).ToArray, isNewRecord)
+
+            For i As Integer = 0 To names.GetUpperBound(0)
+                If names(i).Length = 0 OrElse Not dRow.Table.Columns.Contains(names(i)) Then Continue For
+                Dim v As String = dRow(names(i)).ToString
+                Dim label As String = If(labels(i).Trim.Length > 0, labels(i).Trim, names(i).Replace("_", " "))
+                Dim maxLen As Integer = 0
+                If required(i).Contains("x") AndAlso v.Trim.Length = 0 Then
+                    Return RulesRefuseInput("Please enter a value for " & label & ".", promptUser)
+                End If
+                If Integer.TryParse(lengths(i), maxLen) AndAlso maxLen > 0 AndAlso v.Length > maxLen Then
+                    Return RulesRefuseInput(label & " can hold at most " & maxLen.ToString & " characters.", promptUser)
+                End If
+                If v.Trim.Length = 0 Then Continue For
+                Select Case types(i)
+                    Case "INT"
+                        If Not IsNumeric(v) OrElse CDbl(v) <> Math.Truncate(CDbl(v)) Then Return RulesRefuseInput(label & " must be a whole number.", promptUser)
+                    Case "NUMERIC"
+                        If Not IsNumeric(v) Then Return RulesRefuseInput(label & " must be a number.", promptUser)
+                    Case "DATETIME"
+                        If Not IsDate(v) Then Return RulesRefuseInput(label & " must be a date.", promptUser)
+                End Select
+            Next
+
+            If isNewRecord AndAlso design IsNot Nothing AndAlso design._dupCheckFld.Length > 0 AndAlso dRow.Table.Columns.Contains(design._dupCheckFld) Then
+                Dim v As String = dRow(design._dupCheckFld).ToString
+                If v.Length > 0 AndAlso RulesValueTaken(dRow, design, design._dupCheckFld, v) Then
+                    Dim idx As Integer = Array.IndexOf(names, design._dupCheckFld)
+                    Dim label As String = If(idx >= 0 AndAlso labels(idx).Trim.Length > 0, labels(idx).Trim, design._dupCheckFld.Replace("_", " "))
+                    Return RulesRefuseInput("A record with " & label & " """ & v & """ already exists.", promptUser)
+                End If
+            End If
+            Return True
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, promptUser, "")
+            Return False
+        End Try
     End Function
 
     Friend Function ReferenceToTableObject(ByRef added As Boolean, ByVal tableName As String) As objTbl
@@ -160,6 +289,90 @@ Friend Module gBase
 
     Friend Sub ShowCustomReportSettings()
         Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+    End Sub
+
+    ''' <summary>Lookup_Type of the form editor's custom labels and visibility in System_Lookups.</summary>
+    Friend Const LKUP_CUSTOMOPTS As String = "CUSTOMOPTS"
+
+    ''' <summary>
+    ''' Stores the form editor's labels and visibility for a table and section: one System_Lookups row
+    ''' with Lookup_Type "CUSTOMOPTS", Field_Name = the section tag, Dependency_List = the field names
+    ''' and Lookup_Values = labels & line feed & visible (both pipe lists by field position).
+    ''' </summary>
+    Friend Function SaveCustomOptions(tableName As String, sectionTag As String, fldNames As String, labels As String, visible As String) As Boolean
+        Return SysSaveCustomSetting(LKUP_CUSTOMOPTS, tableName, If(sectionTag, ""), fldNames, New ArrayList From {If(labels, ""), If(visible, "")})
+    End Function
+
+    ''' <summary>Removes the stored custom labels and visibility, so the design's apply again.</summary>
+    Friend Function DeleteCustomOptions(tableName As String, sectionTag As String) As Boolean
+        Return SysSaveCustomSetting(LKUP_CUSTOMOPTS, tableName, If(sectionTag, ""), "", New ArrayList From {"DELETE"})
+    End Function
+
+    ''' <summary>The System_Lookups row of the type, table and field; Nothing when none (or no database).</summary>
+    Private Function LookupRowRead(ByVal lookupType As String, ByVal tableName As String, ByVal fieldName As String) As DataRow
+        Dim conn As String = mData.CurrentConnectionString
+        If conn.Length = 0 Then Return Nothing
+        Dim prms As New Dictionary(Of String, Object) From {{"@t", lookupType}, {"@tb", tableName}, {"@f", fieldName}}
+        Dim tbl As DataTable = gData.ReadDataTable(conn, "SELECT KeyID, Dependency_List, Lookup_Values FROM " & _tblSysLkups &
+                                                   " WHERE Lookup_Type = @t AND Table_Name = @tb AND Field_Name = @f AND " & mData.FILTER_ACTIVE,
+                                                   "", "", "", "", "", "", "", 0, False, prms)
+        If tbl Is Nothing OrElse tbl.Rows.Count = 0 Then Return Nothing
+        Return tbl.Rows(0)
+    End Function
+
+    ''' <summary>The pipe list's entries, padded with "" to the given count.</summary>
+    Private Function PadList(ByVal pipeList As String, ByVal count As Integer) As List(Of String)
+        Dim items As New List(Of String)(If(pipeList, "").Split("|"c))
+        Do While items.Count < count
+            items.Add("")
+        Loop
+        Return items
+    End Function
+
+    ''' <summary>Logs why a row was refused and, when asked, tells the user.</summary>
+    Private Function RulesRefuseInput(ByVal message As String, ByVal promptUser As Boolean) As Boolean
+        gLogs.WriteErrorLog("Record not saved: " & message)
+        If promptUser Then MessageBox.Show(message, "Please Check", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' WHERE text limiting a table's rows to the row's own parent record (child tables such as
+    ''' Appraisal_Items number and check their rows per parent); "" for other tables.
+    ''' </summary>
+    Private Function RulesParentScope(ByVal dRow As DataRow, ByVal design As objTbl, ByVal prms As Dictionary(Of String, Object)) As String
+        If design._parentTable.Length = 0 OrElse design._parentKeyFld.Length = 0 OrElse Not dRow.Table.Columns.Contains(design._parentKeyFld) Then Return ""
+        Dim parentKey As String = dRow(design._parentKeyFld).ToString
+        If parentKey.Length = 0 Then Return ""
+        prms("@parent") = parentKey
+        Return " AND " & design._parentKeyFld & " = @parent"
+    End Function
+
+    ''' <summary>True when another active row (of the same parent) holds the value in the field.</summary>
+    Private Function RulesValueTaken(ByVal dRow As DataRow, ByVal design As objTbl, ByVal fieldName As String, ByVal value As String) As Boolean
+        Dim prms As New Dictionary(Of String, Object) From {{"@v", value}, {"@k", If(dRow.Table.Columns.Contains("KeyID"), dRow("KeyID").ToString, "")}}
+        Dim sql As String = "SELECT COUNT(*) AS Cnt FROM " & design._tableName & " WHERE " & fieldName & " = @v AND " & mData.FILTER_ACTIVE &
+                            " AND KeyID <> @k" & RulesParentScope(dRow, design, prms)
+        Dim tbl As DataTable = gData.ReadDataTable(mData.CurrentConnectionString, sql, "", "", "", "", "", "", "", 0, False, prms)
+        Return tbl IsNot Nothing AndAlso tbl.Rows.Count > 0 AndAlso CLng(tbl.Rows(0)("Cnt")) > 0
+    End Function
+
+    ''' <summary>
+    ''' Gives a new row with an empty auto-number field the last number + 1, or _autoNumStart (1 when
+    ''' the start is 0) for the first row.
+    ''' </summary>
+    Private Sub RulesAssignAutoNumber(ByRef dRow As DataRow, ByVal design As objTbl)
+        Dim fld As String = design._autoNumField
+        If fld.Length = 0 OrElse Not dRow.Table.Columns.Contains(fld) Then Exit Sub
+        If dRow(fld).ToString.Trim.Length > 0 Then Exit Sub
+        Dim prms As New Dictionary(Of String, Object)
+        Dim sql As String = "SELECT MAX(CAST(" & fld & " AS INTEGER)) AS LastNo FROM " & design._tableName & " WHERE 1 = 1" & RulesParentScope(dRow, design, prms)
+        Dim tbl As DataTable = gData.ReadDataTable(mData.CurrentConnectionString, sql, "", "", "", "", "", "", "", 0, False, prms)
+        If tbl Is Nothing Then Exit Sub
+        Dim first As Long = If(design._autoNumStart > 0, design._autoNumStart, 1)
+        Dim nextNo As Long = first
+        If tbl.Rows.Count > 0 AndAlso tbl.Rows(0)("LastNo") IsNot DBNull.Value Then nextNo = Math.Max(CLng(tbl.Rows(0)("LastNo")) + 1, first)
+        dRow(fld) = nextNo.ToString
     End Sub
 
     ''' <summary>

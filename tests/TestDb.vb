@@ -1,3 +1,5 @@
+' Tests share process-wide state (the data folder variable, the open database, the login, and
+' libgdiplus, which crashes when forms are made on two threads at once), so they run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
