@@ -64,6 +64,18 @@ Friend Class fPage
             Next
         End If
         ' The chart window and the reports menu add their buttons here with AddPageButton.
+        ' Reports menu: the reports filed under this table, single-record ones for the record shown.
+        Dim sngRpts As ArrayList = Nothing, fullRpts As ArrayList = Nothing
+        If Not isDialog AndAlso gBase.ActiveReports(sngRpts, fullRpts, tbl._tableName) Then
+            Dim mnuReports As New ToolStripDropDownButton("Reports") With {.Name = "btnReports"}
+            For Each title As String In sngRpts
+                mnuReports.DropDownItems.Add(title & " (this record)", Nothing, Sub() gBase.NewSysReports().RunReports(New ArrayList From {title}, Nothing, CurrentKeyID, tbl._tableName, True, False, "", False))
+            Next
+            For Each title As String In fullRpts
+                mnuReports.DropDownItems.Add(title, Nothing, Sub() gBase.NewSysReports().RunReports(Nothing, New ArrayList From {title}, "", tbl._tableName, True, False, "", False))
+            Next
+            tsButtons.Items.Add(mnuReports)
+        End If
 
         tbl._fPage = Me
         tbl._cFlds = cFlds
