@@ -126,6 +126,7 @@ Friend Class fPage
             _split.SplitterDistance = Math.Min(380, Math.Max(50, Me.ClientSize.Width \ 3))
         Catch
         End Try
+        ReloadGrid() ' the list loaded before the window had its handle shows only after a reload
     End Sub
 
     Private Sub fPage_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed

@@ -151,6 +151,9 @@ Friend MustInherit Class objTbl
                     SetColumnValue(dRow, fld, cFlds.GetFieldValue(fld))
                 End If
             Next
+            For Each kv As KeyValuePair(Of String, Object) In _panelBytes
+                If dRow.Table.Columns.Contains(kv.Key) Then SetColumnValue(dRow, kv.Key, kv.Value)
+            Next
             Return True
         Catch ex As Exception
             gLogs.WriteToLog(ex, True, "")
@@ -162,11 +165,14 @@ Friend MustInherit Class objTbl
     Friend Sub ShowRowOnForm(ByRef cFlds As ctrlFlds, ByVal dRow As DataRow)
         Try
             If cFlds Is Nothing Then Exit Sub
+            _panelBytes.Clear()
             Dim fNames() As String = _fldNames.Split("|"c)
             Dim fFormats() As String = _fldFormats.Split("|"c)
             Dim fTypes() As String = _fldTypes.Split("|"c)
             For i As Integer = 0 To fNames.GetUpperBound(0)
                 Dim fld As String = fNames(i)
+                ' Bytes (such as a report layout) stay with the panel, shown or not, until the row is read back.
+                If dRow IsNot Nothing AndAlso dRow.Table.Columns.Contains(fld) AndAlso TypeOf dRow(fld) Is Byte() Then _panelBytes(fld) = dRow(fld)
                 If fld.Length = 0 OrElse Not cFlds.HasField(fld) Then Continue For
                 Dim v As Object = DBNull.Value
                 If dRow IsNot Nothing AndAlso dRow.Table.Columns.Contains(fld) Then v = dRow(fld)
@@ -312,5 +318,8 @@ Friend MustInherit Class objTbl
         If n > 0 Then LoadNavigator(True, True)
         Return n > 0
     End Function
+
+    ''' <summary>Byte values (attachments) of the record on the panel, by field: ShowRowOnForm keeps them for ReadRowFromForm.</summary>
+    Friend _panelBytes As New Dictionary(Of String, Object)
 
 End Class

@@ -18,6 +18,7 @@ Public Class ReportTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        gApp.CloseAllAppObjects()
         mData.SetCurrentDatabase("")
     End Sub
 
@@ -83,6 +84,14 @@ Public Class ReportTests
         Finally
             gBase.UserName = keepUser
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub RecordPageOffersTheReportsFiledUnderItsTable()
+        Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
+        Dim mnu As ToolStripDropDownButton = page.tsButtons.Items("btnReports")
+        Assert.Equal({"Appraisal (this record)", "Appraisals List"}, mnu.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
+        page.Close()
     End Sub
 
     <Fact>

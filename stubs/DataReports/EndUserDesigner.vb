@@ -17,7 +17,7 @@ Namespace DataReports.Design.UserDesigner
         Friend WithEvents cboMode As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 90}
         Friend WithEvents lstData As New ListBox With {.Dock = DockStyle.Fill}
         Friend WithEvents lstFields As New ListBox With {.Dock = DockStyle.Fill}
-        Friend WithEvents txtCaption As New TextBox With {.Width = 150}
+        Friend WithEvents txtCaption As New TextBox With {.Width = 120}
         Friend WithEvents txtWidth As New TextBox With {.Width = 50}
         Friend WithEvents txtScript As New TextBox With {.Multiline = True, .Dock = DockStyle.Fill, .ScrollBars = ScrollBars.Both, .Font = New Font(FontFamily.GenericMonospace, 9)}
 

@@ -257,12 +257,12 @@ Namespace DataReports
                 Next
                 If Pages.Count = 0 Then NewPage()
             Else
-                ' Column widths shrink together when they do not fit across the page.
+                ' Column widths scale together to fill the width of the page.
                 Dim total As Single = 0
                 For Each f As ReportField In flds
                     total += f.Width
                 Next
-                Dim scale As Single = If(total > _pageW - 2 * MARGIN, (_pageW - 2 * MARGIN) / total, 1)
+                Dim scale As Single = (_pageW - 2 * MARGIN) / Math.Max(total, 1)
                 Dim headerRow = Sub()
                                     Dim x As Single = MARGIN
                                     For Each f As ReportField In flds
