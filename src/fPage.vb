@@ -74,6 +74,9 @@ Friend Class fPage
             For Each title As String In fullRpts
                 mnuReports.DropDownItems.Add(title, Nothing, Sub() gBase.NewSysReports().RunReports(Nothing, New ArrayList From {title}, "", tbl._tableName, True, False, "", False))
             Next
+            mnuReports.DropDownItems.Add(New ToolStripSeparator)
+            mnuReports.DropDownItems.Add("E-mail Subject Template...", Nothing, Sub() gBase.NewSysReports().EditEmailSubjectTemplate(tbl.ReadDataRow(CurrentKeyID), tbl._tableName, tbl._fldNames, tbl._fldTypes))
+            mnuReports.DropDownItems.Add("E-mail File Name Template...", Nothing, Sub() gBase.NewSysReports().EditEmailFileNameTemplate(tbl.ReadDataRow(CurrentKeyID), tbl._tableName, tbl._fldNames, tbl._fldTypes))
             tsButtons.Items.Add(mnuReports)
         End If
 

@@ -90,7 +90,7 @@ Public Class ReportTests
     Public Sub RecordPageOffersTheReportsFiledUnderItsTable()
         Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
         Dim mnu As ToolStripDropDownButton = page.tsButtons.Items("btnReports")
-        Assert.Equal({"Appraisal (this record)", "Appraisals List"}, mnu.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
+        Assert.Equal({"Appraisal (this record)", "Appraisals List"}, mnu.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text).Take(2).ToArray)
         page.Close()
     End Sub
 
