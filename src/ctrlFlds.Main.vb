@@ -13,7 +13,7 @@ Partial Class ctrlFlds
     Friend Event _RequestRefreshAddEditItem As _RequestRefreshAddEditItemEventHandler
     Friend Event _TextBoxLostFocus As _TextBoxLostFocusEventHandler
 
-    Private Const LABEL_WIDTH As Integer = 140
+    Private Const LABEL_WIDTH As Integer = 130
     Private Const ROW_GAP As Integer = 6
     Private Const LINE_HEIGHT As Integer = 15
 
@@ -92,7 +92,7 @@ Partial Class ctrlFlds
                 End If
             Next
 
-            Dim lefts() As Integer = {0, 8, 8 + LABEL_WIDTH + tbl._defaultColumnWidth + 24}
+            Dim lefts() As Integer = {0, 8, 8 + LABEL_WIDTH + tbl._defaultColumnWidth + 16}
             Dim colWidths() As Integer = {0, tbl._defaultColumnWidth, tbl._defaultColumnWidth2}
             Dim tops() As Integer = {0, 8, 8}
             Dim tabCtr As Integer = 0
@@ -115,7 +115,8 @@ Partial Class ctrlFlds
                     total += WidthFactor(Part(widths, i))
                 Next
                 Dim first As Integer = members(0)
-                AddFieldLabel(names(first), If(Part(codes, first) = "chktxt", "", Part(labels, first)), left, top, Part(required, first).Contains("x"))
+                Dim anyRequired As Boolean = members.Exists(Function(m) Part(required, m).Contains("x"))
+                AddFieldLabel(names(first), If(Part(codes, first) = "chktxt", "", Part(labels, first)), left, top, anyRequired)
                 Dim rowHeight As Integer = 22
                 Dim x As Integer = left + LABEL_WIDTH
                 For Each i As Integer In members
@@ -159,7 +160,7 @@ Partial Class ctrlFlds
 
     Private Function AddFieldLabel(ByVal fld As String, ByVal caption As String, ByVal left As Integer, ByVal top As Integer, ByVal isRequired As Boolean) As Label
         Dim lbl As New Label With {.Name = "lbl" & fld, .Text = caption, .Left = left, .Top = top + 3,
-                                   .Width = LABEL_WIDTH - 6, .Height = 17, .AutoEllipsis = True, .BackColor = Color.Transparent}
+                                   .Width = LABEL_WIDTH - 6, .Height = 17, .AutoEllipsis = True, .BackColor = Color.Transparent, .UseMnemonic = False}
         Panel1.Controls.Add(lbl)
         If isRequired Then lbl.Font = New Font(lbl.Font, FontStyle.Bold)
         Return lbl
@@ -167,7 +168,7 @@ Partial Class ctrlFlds
 
     Private Sub AddSectionLabel(ByVal caption As String, ByVal left As Integer, ByVal top As Integer, ByVal width As Integer)
         Dim lbl As New Label With {.Name = "lblSection" & caption, .Text = caption, .Left = left, .Top = top + 4, .Width = width,
-                                   .Height = 20, .BorderStyle = BorderStyle.None, .ForeColor = Color.White, .BackColor = Color.SteelBlue}
+                                   .Height = 20, .ForeColor = Color.White, .BackColor = Color.SteelBlue, .UseMnemonic = False}
         lbl.Font = New Font(lbl.Font, FontStyle.Bold)
         Panel1.Controls.Add(lbl)
     End Sub
@@ -187,7 +188,7 @@ Partial Class ctrlFlds
             AddWebBrowserControl(fld, 200, width, top, left, tabCtr, customButtons.Replace(";", "|"))
             Return 200
         ElseIf code = "chktxt" Then
-            Dim chk As New CheckBox With {.Text = caption, .AutoSize = False}
+            Dim chk As New CheckBox With {.Text = caption, .AutoSize = False, .UseMnemonic = False}
             AddHandler chk.CheckedChanged, AddressOf FieldCheckChanged
             ctrl = chk
         ElseIf code.StartsWith("cbo") Then

@@ -14,6 +14,7 @@ Friend Class fPage
     Private _tbl As objTbl
     Private _rows As DataTable = Nothing
     Private _isDialog As Boolean = False
+    Private Const GRID_WIDTH As Integer = 320
 
     ''' <summary>The navigator value of the record last saved (what AddEditRecord hands back).</summary>
     Friend SavedNavigatorValue As String = ""
@@ -38,7 +39,7 @@ Friend Class fPage
         cFlds = New ctrlFlds With {.Dock = DockStyle.Fill}
         _split.Panel1.Controls.Add(ctrlGrid)
         _split.Panel2.Controls.Add(cFlds)
-        tsButtons = New ToolStrip With {.GripStyle = ToolStripGripStyle.Hidden, .Dock = DockStyle.Top}
+        tsButtons = New ToolStrip With {.GripStyle = ToolStripGripStyle.Hidden, .Dock = DockStyle.Top, .ShowItemToolTips = False}
         Dim status As New StatusStrip
         lblStatus = New ToolStripStatusLabel
         status.Items.Add(lblStatus)
@@ -50,7 +51,7 @@ Friend Class fPage
         AddPageButton("Save", AddressOf btnSave_Click)
         AddPageButton("Delete", AddressOf btnDelete_Click)
         AddPageButton(If(isDialog, "Cancel", "Close"), AddressOf btnClose_Click)
-        tsButtons.Items.Add(New ToolStripSeparator)
+        If (tbl._optionBtns & tbl._childTables).Trim.Length > 0 Then tsButtons.Items.Add(New ToolStripSeparator)
         For Each opt As String In tbl._optionBtns.Split("|"c)
             If opt.Trim = "-" Then
                 tsButtons.Items.Add(New ToolStripSeparator)
@@ -69,6 +70,8 @@ Friend Class fPage
         tbl._cFlds = cFlds
         tbl._connString = tbl.ActiveConnection()
         cFlds.LoadFieldControls(tbl)
+        ' Wide enough for the record list and both columns of the panel, within the screen.
+        Me.Width = Math.Min(GRID_WIDTH + cFlds.LastCtrlRight + 60, Screen.PrimaryScreen.WorkingArea.Width)
         tbl.FillLists(cFlds)
         ctrlGrid.InitializeSimpleGrid()
     End Sub
@@ -111,7 +114,7 @@ Friend Class fPage
     Private Sub fPage_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         gForms.LocateMe(Me, True, _tbl._tableName, False, False)
         Try
-            _split.SplitterDistance = Math.Min(380, Math.Max(50, Me.ClientSize.Width \ 3))
+            _split.SplitterDistance = Math.Min(GRID_WIDTH, Math.Max(50, Me.ClientSize.Width \ 3))
         Catch
         End Try
     End Sub
@@ -248,7 +251,10 @@ Friend Class fPage
             MessageBox.Show("Save this record first.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return Nothing
         End If
-        Return gBase.OpenTablePageByName(childTable, "", False, "", keyID)
+        Dim child As fPage = gBase.OpenTablePageByName(childTable, "", False, "", keyID)
+        ' Owned by this page, so it stays in front of it (and closes with it).
+        If child IsNot Nothing AndAlso child.Owner Is Nothing Then child.Owner = Me
+        Return child
     End Function
 
     Private Function DefaultsSection() As String
@@ -264,7 +270,6 @@ Friend Class fPage
     End Sub
 
     Private Sub btnSave_Click(sender As Object, e As EventArgs)
-        Me.Validate()
         If SaveRecord(True) AndAlso _isDialog Then
             Me.DialogResult = DialogResult.OK
             Me.Close()
