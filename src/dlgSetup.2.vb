@@ -35,7 +35,7 @@ Partial Friend Class dlgSetup
     Dim _appraisalListFields As String = "Appraisal_Status"
 
     Dim _appraisalItmsTblName As String = gApp._tblAppraisalItems
-    Dim _appraisalItmsListFields As String = "Item_Unit|Item_Category|Item_Condition"
+    Dim _appraisalItmsListFields As String = "Item_Unit|Item_Type|Item_Condition"
 
     Public Sub New()
         InitializeComponent()

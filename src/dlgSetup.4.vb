@@ -291,7 +291,7 @@ Partial Friend Class dlgSetup
     Private Sub EnableDisableButtons()
         On Error Resume Next
         btnSaveContacts.Enabled = _contactsChanged Or _contactNotesChanged
-        btnAppraisals.Enabled = _appraisalsChanged Or _appraisalItmsChanged
+        btnSaveAppraisals.Enabled = _appraisalsChanged Or _appraisalItmsChanged
     End Sub
 
     Private Sub SaveButtons_EnabledChanged(sender As Object, e As System.EventArgs) Handles btnSaveContacts.EnabledChanged, btnSaveAppraisals.EnabledChanged

@@ -1482,7 +1482,7 @@ Partial Class dlgSetup
         Me.Item_Category.FormattingEnabled = True
         Me.Item_Category.ItemHeight = 15
         Me.Item_Category.Location = New System.Drawing.Point(305, 228)
-        Me.Item_Category.Name = "Item_Category"
+        Me.Item_Category.Name = "Item_Type"
         Me.Item_Category.Size = New System.Drawing.Size(196, 109)
         Me.Item_Category.TabIndex = 5
         Me.Item_Category.Tag = "Appraisal_Items"
@@ -1496,7 +1496,7 @@ Partial Class dlgSetup
         Me.btnItem_Category.ForeColor = System.Drawing.Color.Black
         Me.btnItem_Category.Location = New System.Drawing.Point(506, 269)
         Me.btnItem_Category.Margin = New System.Windows.Forms.Padding(2)
-        Me.btnItem_Category.Name = "btnItem_Category"
+        Me.btnItem_Category.Name = "btnItem_Type"
         Me.btnItem_Category.Size = New System.Drawing.Size(56, 26)
         Me.btnItem_Category.TabIndex = 4
         Me.btnItem_Category.Tag = ""
@@ -1547,7 +1547,7 @@ Partial Class dlgSetup
         Me.lblItem_Category.Font = New System.Drawing.Font("Arial", 9.0!, CType((System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Italic), System.Drawing.FontStyle), System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.lblItem_Category.ForeColor = System.Drawing.Color.Black
         Me.lblItem_Category.Location = New System.Drawing.Point(305, 205)
-        Me.lblItem_Category.Name = "lblItem_Category"
+        Me.lblItem_Category.Name = "lblItem_Type"
         Me.lblItem_Category.Size = New System.Drawing.Size(63, 15)
         Me.lblItem_Category.TabIndex = 20
         Me.lblItem_Category.Text = "Item Type"

@@ -128,8 +128,44 @@ Friend Module mData
         Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print, utilities and report settings")
     End Function
 
+    ''' <summary>
+    ''' Shows the SQL Server settings (server, database, login) kept in System_Settings and saves
+    ''' them when the user clicks Save.
+    ''' </summary>
     Friend Sub PromptUserToUpdateServerInfo(ByVal showMessages As Boolean)
-        Throw New NotImplementedException("Setup Wizard: every tab of dlgSetup works")
+        Dim keys() As String = {"SQLServer_Server", "SQLServer_Database", "SQLServer_Login"}
+        Dim captions() As String = {"Server:", "Database:", "Login Name:"}
+        Try
+            Using frm As New Form With {.Text = "SQL Server", .FormBorderStyle = FormBorderStyle.FixedDialog, .MinimizeBox = False,
+                                        .MaximizeBox = False, .ShowInTaskbar = False, .StartPosition = FormStartPosition.CenterParent,
+                                        .ClientSize = New Size(380, 160)}
+                Dim boxes As New List(Of TextBox)
+                For i As Integer = 0 To keys.GetUpperBound(0)
+                    frm.Controls.Add(New Label With {.Text = captions(i), .AutoSize = True, .Location = New Point(12, 15 + i * 32)})
+                    Dim txt As New TextBox With {.Text = gBase.ReadSystemSetting(keys(i)), .Width = 255, .Location = New Point(110, 12 + i * 32)}
+                    boxes.Add(txt)
+                    frm.Controls.Add(txt)
+                Next
+                Dim btnSave As New Button With {.Text = "Save", .DialogResult = DialogResult.OK, .Location = New Point(204, 122)}
+                Dim btnCancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel, .Location = New Point(290, 122)}
+                frm.Controls.Add(btnSave)
+                frm.Controls.Add(btnCancel)
+                frm.AcceptButton = btnSave
+                frm.CancelButton = btnCancel
+                If frm.ShowDialog() = DialogResult.OK Then
+                    Dim saved As Boolean = True
+                    For i As Integer = 0 To keys.GetUpperBound(0)
+                        saved = gBase.SaveSystemSetting(keys(i), boxes(i).Text.Trim) And saved
+                    Next
+                    If showMessages OrElse Not saved Then
+                        MessageBox.Show(If(saved, "The server settings were saved.", "The server settings were not saved."), "SQL Server",
+                                        MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    End If
+                End If
+            End Using
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, showMessages, "")
+        End Try
     End Sub
 
 End Module
