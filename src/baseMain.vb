@@ -21,6 +21,8 @@ Friend Class baseMain
     End Sub
 
     Private Sub baseMain_Load(sender As Object, e As EventArgs) Handles Me.Load
+        ' The backup-on-close choices come from the saved preferences.
+        PreferencesUpdated()
         OpenPage()
     End Sub
 
@@ -53,24 +55,126 @@ Friend Class baseMain
         End If
     End Sub
 
+    ''' <summary>
+    ''' Lets the user open a database from the recent list, browse for one or create a new one
+    ''' (dlgOpenDatabase). When one opened, the open table objects of the previous database are
+    ''' closed and _curDatabase and _isLoggedIn follow the new one; a cancel changes nothing.
+    ''' </summary>
     Friend Sub OpenDBFromList()
-        Throw New NotImplementedException("Database: new and open SQLite databases, tables from the table designs, recent list, backups")
+        Try
+            Dim previous As String = mData.CurrentDatabase
+            Dim opened As Boolean = False
+            Using dlg As New dlgOpenDatabase
+                opened = dlg.ShowOpenDatabase()
+            End Using
+            If opened Then
+                If previous.Length > 0 AndAlso previous <> mData.CurrentDatabase Then
+                    Try
+                        gApp.CloseAllAppObjects(False)
+                    Catch ex As Exception
+                        gLogs.WriteToLog(ex, False, "")
+                    End Try
+                End If
+                _isLoggedIn = gBase.LoginCurrentUser(True)
+            End If
+            _curDatabase = mData.CurrentDatabase
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
+        End Try
     End Sub
 
+    ''' <summary>
+    ''' Copies the open database file into the backup folder chosen in the preferences, or into
+    ''' the cloud stand-in folder, as "name_yyyy-MM-dd_HHmmss.sdb". Nothing happens when there is
+    ''' no open database or no folder is chosen.
+    ''' </summary>
     Friend Sub BackupDatabase(ByVal toCloud As Boolean, ByVal showMessages As Boolean)
-        Throw New NotImplementedException("Database: new and open SQLite databases, tables from the table designs, recent list, backups")
+        Try
+            Dim dbPath As String = mData.CurrentDatabase
+            Dim folder As String = mData.BackupFolder(toCloud)
+            If dbPath.Length = 0 OrElse folder.Length = 0 OrElse Not System.IO.File.Exists(dbPath) Then Exit Sub
+            If Not System.IO.Directory.Exists(folder) Then System.IO.Directory.CreateDirectory(folder)
+            Dim copyPath As String = System.IO.Path.Combine(folder, System.IO.Path.GetFileNameWithoutExtension(dbPath) & "_" &
+                                                            Now.ToString("yyyy-MM-dd_HHmmss") & System.IO.Path.GetExtension(dbPath))
+            System.IO.File.Copy(dbPath, copyPath, True)
+            If showMessages Then MessageBox.Show("The database was copied to" & vbCrLf & copyPath, "Backup", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, showMessages, "")
+        End Try
     End Sub
 
+    ''' <summary>
+    ''' The security pass over the window: every button ("btn..." control) not named in the
+    ''' pipe-delimited exceptions is enabled only while a user is logged in. Refreshes
+    ''' _userIsAdmin and shows the logged-in user's name.
+    ''' </summary>
     Friend Sub SetBaseSecurity(ByVal securityExceptions As String)
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+        Try
+            Dim exceptions As New List(Of String)(securityExceptions.Split("|"c))
+            _userIsAdmin = _isLoggedIn AndAlso gBase.UserIsAdmin()
+            For Each ctrl As Control In Me.Controls
+                If ctrl.Name.StartsWith("btn") AndAlso Not exceptions.Contains(ctrl.Name) Then ctrl.Enabled = _isLoggedIn
+            Next
+            If _isLoggedIn Then ShowLoginName(gBase.UserName)
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, "")
+        End Try
     End Sub
 
+    ''' <summary>
+    ''' Applies the preferences: the back colour and grid colours to the other open windows, and
+    ''' the backup-on-close choices to _backupToFolder/_backupToCloud.
+    ''' </summary>
     Friend Sub PreferencesUpdated()
-        Throw New NotImplementedException("Main window: login and security, preferences, sticky note, Utilities window, licence, links and window handling")
+        Try
+            _backupToFolder = (gPrefs.UserPrefRead("Backup", "BackupToFolder") = "Yes")
+            _backupToCloud = (gPrefs.UserPrefRead("Backup", "BackupToCloud") = "Yes")
+            For Each frm As Form In Application.OpenForms
+                ' The main window's own colour is its skin's transparency key, so it stays.
+                If frm Is Me Then Continue For
+                If TypeOf frm Is baseDlg Then DirectCast(frm, baseDlg)._backcolorDark = gPrefs.PrefFormBackColor
+                frm.BackColor = gPrefs.PrefFormBackColor
+                ApplyGridColors(frm)
+            Next
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, "")
+        End Try
     End Sub
 
     Friend Sub OpenTablePage(ByVal tableName As String, ByVal showModal As Boolean)
-        Throw New NotImplementedException("Record pages: objTbl, the field panel (ctrlFlds) and the page window with its record grid")
+        gBase.OpenTablePageByName(tableName, "", showModal, "")
+    End Sub
+
+    ''' <summary>
+    ''' The Utilities window's New Database: asks for a file name, creates and opens the database
+    ''' (as the Open Database dialog's New button does) and logs in to it.
+    ''' </summary>
+    Friend Sub NewDatabase()
+        Try
+            Dim path As String = gDialogs.ShowSaveDialog("New Database", "SQLite Database (*.sdb)|*.sdb", "", "Company" & mData.DatabaseFileExtension)
+            If path.Length = 0 Then Exit Sub
+            If System.IO.Path.GetExtension(path).Length = 0 Then path &= mData.DatabaseFileExtension
+            Dim previous As String = mData.CurrentDatabase
+            Using dlg As New dlgOpenDatabase
+                If Not dlg.CreateAndOpen(path) Then Exit Sub
+            End Using
+            If previous.Length > 0 AndAlso previous <> mData.CurrentDatabase Then gApp.CloseAllAppObjects(False)
+            _isLoggedIn = gBase.LoginCurrentUser(True)
+            _curDatabase = mData.CurrentDatabase
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
+        End Try
+    End Sub
+
+    ''' <summary>Gives every grid inside the control the preferred background and selection colours.</summary>
+    Private Sub ApplyGridColors(ByVal parent As Control)
+        For Each ctrl As Control In parent.Controls
+            If TypeOf ctrl Is DataGridView Then
+                DirectCast(ctrl, DataGridView).BackgroundColor = gPrefs.PrefFormBackColor
+                DirectCast(ctrl, DataGridView).DefaultCellStyle.SelectionBackColor = gPrefs.PrefGridSelectionColor
+            End If
+            ApplyGridColors(ctrl)
+        Next
     End Sub
 
 End Class
