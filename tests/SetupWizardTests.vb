@@ -1,5 +1,12 @@
 ''' <summary>The Setup Wizard (dlgSetup) driven through its own methods and controls.</summary>
 Public Class SetupWizardTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        gApp.CloseAllAppObjects()
+        gBase.LogoutUser()
+        mData.SetCurrentDatabase("")
+    End Sub
 
     ''' <summary>A new private data folder with a new database made current.</summary>
     Private Function NewDatabase() As String
@@ -8,6 +15,131 @@ Public Class SetupWizardTests
         mData.SetCurrentDatabase(path)
         Return path
     End Function
+
+    ''' <summary>
+    ''' Opens the wizard through ShowSetupWizard; steps run once it shows and end by closing it.
+    ''' Should a step fail, the editor's changes are undone and OK closes the wizard.
+    ''' </summary>
+    Private Sub RunWizard(ByVal steps As Action(Of dlgSetup))
+        Dim failure As Exception = Nothing
+        Using dlg As New dlgSetup
+            AddHandler dlg.Shown, Sub()
+                                      Try
+                                          steps(dlg)
+                                      Catch ex As Exception
+                                          failure = ex
+                                      End Try
+                                      If dlg.DialogResult = DialogResult.None Then
+                                          dlg.TabControl1.SelectedTab = dlg.TabPage4
+                                          dlg.CtrlCustomOpts1.btnCancel.PerformClick()
+                                          dlg.btnOK.PerformClick()
+                                      End If
+                                  End Sub
+            dlg.ShowSetupWizard()
+        End Using
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
+    ''' <summary>Answers the next input box with the text, as the user would type it.</summary>
+    Private Sub AnswerInputBox(ByVal text As String)
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim box As Form = Application.OpenForms(Application.OpenForms.Count - 1)
+                                 If TypeOf box Is dlgSetup OrElse box.AcceptButton Is Nothing Then Exit Sub
+                                 tmr.Dispose()
+                                 For Each ctrl As Control In box.Controls
+                                     If TypeOf ctrl Is TextBox Then ctrl.Text = text
+                                 Next
+                                 box.AcceptButton.PerformClick()
+                             End Sub
+        tmr.Start()
+    End Sub
+
+    ''' <summary>A control of a table's page, opened afresh.</summary>
+    Private Function PageControl(ByVal tableName As String, ByVal controlName As String) As Control
+        gApp.CloseAllAppObjects()
+        Return gBase.OpenTablePageByName(tableName, "", False, "").cFlds.FindMyControl(controlName)
+    End Function
+
+    Private Function PageList(ByVal tableName As String, ByVal fieldName As String) As List(Of String)
+        Dim items As New List(Of String)
+        For Each itm As Object In CType(PageControl(tableName, fieldName), ComboBox).Items
+            items.Add(itm.ToString)
+        Next
+        Return items
+    End Function
+
+    <Fact>
+    Public Sub ListValueAddedAndSavedIsOfferedByThePageUntilDeleted()
+        NewDatabase()
+        RunWizard(Sub(dlg)
+                      dlg.TabControl1.SelectedTab = dlg.TabPage3
+                      Assert.False(dlg.btnSaveAppraisals.Enabled)
+                      AnswerInputBox("Awaiting Photos")
+                      dlg.btnAppraisal_Status.PerformClick()
+                      AnswerInputBox("Silverware")
+                      dlg.btnItem_Category.PerformClick()
+                      Assert.True(dlg.btnSaveAppraisals.Enabled)
+                      dlg.btnSaveAppraisals.PerformClick()
+                      Assert.False(dlg.btnSaveAppraisals.Enabled)
+                      dlg.btnCancel.PerformClick()
+                  End Sub)
+        Assert.Contains("Awaiting Photos", PageList(gApp._tblAppraisals, "Appraisal_Status"))
+        Assert.Contains("Silverware", PageList(gApp._tblAppraisalItems, "Item_Type"))
+
+        RunWizard(Sub(dlg)
+                      dlg.TabControl1.SelectedTab = dlg.TabPage3
+                      dlg.Appraisal_Status.SelectedItem = "Awaiting Photos"
+                      GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg.Appraisal_Status, New Object() {EventArgs.Empty})
+                      Assert.Equal(0, dlg.Appraisal_Status.Items.Count)
+                      dlg.btnSaveAppraisals.PerformClick()
+                      dlg.btnCancel.PerformClick()
+                  End Sub)
+        Assert.DoesNotContain("Awaiting Photos", PageList(gApp._tblAppraisals, "Appraisal_Status"))
+    End Sub
+
+    <Fact>
+    Public Sub SecurityBoxesRoundTripThroughTheSettings()
+        NewDatabase()
+        RunWizard(Sub(dlg)
+                      dlg.chkSecurityEnable.Checked = True
+                      dlg.chkSecurityWinLogin.Checked = True
+                      dlg.btnOK.PerformClick()
+                  End Sub)
+        Assert.True(gBase.SecurityEnabled())
+        Assert.True(gBase.SecurityWindowsLoginEnabled())
+
+        Assert.True(gBase.LoginCurrentUser(False))
+        RunWizard(Sub(dlg)
+                      Assert.True(dlg.chkSecurityEnable.Checked)
+                      Assert.True(dlg.chkSecurityWinLogin.Checked)
+                      dlg.chkSecurityEnable.Checked = False
+                      Assert.False(dlg.chkSecurityWinLogin.Checked)
+                      dlg.btnOK.PerformClick()
+                  End Sub)
+        Assert.False(gBase.SecurityEnabled())
+        Assert.False(gBase.SecurityWindowsLoginEnabled())
+    End Sub
+
+    <Fact>
+    Public Sub LabelSavedInTheFormEditorShowsOnTheContactsPageUntilCleared()
+        NewDatabase()
+        Dim previewLabel As String = ""
+        RunWizard(Sub(dlg)
+                      dlg.TabControl1.SelectedTab = dlg.TabPage4
+                      dlg.CtrlCustomOpts1.Controls.Find("txtCompany_Name", True)(0).Text = "Firm"
+                      Assert.False(dlg.btnOK.Enabled)
+                      dlg.CtrlCustomOpts1.btnSave.PerformClick()
+                      Assert.True(dlg.btnOK.Enabled)
+                      dlg.btnPreview.PerformClick()
+                      previewLabel = gBase.ReferenceToTableObject(False, gApp._tblContacts)._cFlds.FindMyControl("lblCompany_Name").Text
+                      gApp.CloseAllAppObjects()
+                      Assert.True(dlg.DeleteFormCustomOptions())
+                      dlg.btnOK.PerformClick()
+                  End Sub)
+        Assert.Equal("Firm", previewLabel)
+        Assert.Equal("Company Name", PageControl(gApp._tblContacts, "lblCompany_Name").Text)
+    End Sub
 
     <Fact>
     Public Sub ImportFromEarlierVersionAddsRowsByColumnName()
