@@ -52,7 +52,7 @@ Partial Friend Class dlgSetup
 
             Dim msg As String = ""
             For Each kv As KeyValuePair(Of String, Integer) In counts
-                msg &= kv.Key.Replace("_", " ") & ":  " & If(kv.Value < 0, "not in the file", kv.Value.ToString & " rows added") & vbCrLf
+                msg &= kv.Key.Replace("_", " ") & ":  " & If(kv.Value < 0, "not in the file", kv.Value.ToString & " added") & vbCrLf
             Next
             MessageBox.Show("Import from " & IO.Path.GetFileName(filePath) & vbCrLf & vbCrLf & msg, "Import", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
