@@ -54,7 +54,10 @@ Friend Module gDialogs
 
     Friend Function ShowCheckListBox(ByVal items As ArrayList, ByVal checkedItems As ArrayList, ByVal title As String,
                                      ByVal b1 As Boolean, ByVal b2 As Boolean, ByVal b3 As Boolean) As ArrayList
-        Throw New NotImplementedException("Charts: bar and pie chart controls and the chart window")
+        Using dlg As New dlgCheckList(items, checkedItems, title)
+            If dlg.ShowDialog = DialogResult.OK Then Return dlg.CheckedValues
+        End Using
+        Return Nothing
     End Function
 
     Friend Function ShowListBox(ByVal items As Object, ByVal selected As String, ByVal prompt As String, Optional ByVal displayColIdx As Integer = 0) As String
