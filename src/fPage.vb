@@ -62,6 +62,7 @@ Friend Class fPage
             For Each child As String In tbl._childTables.Split("|"c)
                 If child.Trim.Length > 0 Then AddPageButton(child.Trim.Replace("_", " "), AddressOf ChildButton_Click).Tag = child.Trim
             Next
+            AddPageButton("Chart", AddressOf btnChart_Click)
         End If
         ' The chart window and the reports menu add their buttons here with AddPageButton.
 
@@ -339,5 +340,12 @@ Friend Class fPage
     End Sub
 
 #End Region
+
+    ''' <summary>Opens the chart window for the page's current rows.</summary>
+    Private Sub btnChart_Click(sender As Object, e As EventArgs)
+        Dim frm As New fChart
+        frm.LoadTableChart(_tbl, _rows)
+        frm.Show(Me)
+    End Sub
 
 End Class

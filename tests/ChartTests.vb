@@ -81,28 +81,36 @@ Public Class ChartTests
     End Sub
 
     <Fact>
-    Public Sub ChartWindowSumsByFilterFieldAndRemembersTheChartType()
-        TestDb.NewDataFolder()
-        Dim appr As New objAppraisal With {._usingCustomOptions = False}
-        appr.InitializeDesign()
-        Dim rows As DataTable = appr._newTbl.Clone
+    Public Sub PageChartButtonChartsThePageRowsAndRemembersTheChartType()
+        Dim path As String = IO.Path.Combine(TestDb.NewDataFolder(), "Charts.sdb")
+        Assert.True(mData.CreateNewDatabase(path))
+        mData.SetCurrentDatabase(path)
+        Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
         For Each pair As String In {"Open|100", "Open|50", "Closed|25"}
-            Dim rw As DataRow = rows.NewRow
-            rw("Appraisal_Status") = pair.Split("|"c)(0)
-            rw("Total_Value") = pair.Split("|"c)(1)
-            rows.Rows.Add(rw)
+            page.NewRecord()
+            page.cFlds.SetFieldValue("Smith - Ann Smith", "Contacts_ID")
+            page.cFlds.SetFieldValue("Ring " & pair.Replace("|"c, " "c), "Appraisal_Title")
+            page.cFlds.SetFieldValue("Jewellery", "Appraisal_Description")
+            page.cFlds.SetFieldValue(New Date(2024, 3, 15).ToShortDateString, "Appraisal_Date")
+            page.cFlds.SetFieldValue(pair.Split("|"c)(0), "Appraisal_Status")
+            page.cFlds.SetFieldValue(pair.Split("|"c)(1), "Invoice_Amount")
+            Assert.True(page.SaveRecord(False))
         Next
-        Dim frm As New fChart
-        frm.LoadTableChart(appr, rows, "Appraisal_Status")
-        frm.cboValue.SelectedIndex = frm.cboValue.Items.IndexOf("Sum of Total Value")
+        page.tsButtons.Items("btnChart").PerformClick()
+        Dim frm As fChart = Application.OpenForms.OfType(Of fChart).Single
+        frm.cboGroup.SelectedIndex = frm.cboGroup.Items.IndexOf("Appraisal Status")
+        frm.cboValue.SelectedIndex = frm.cboValue.Items.IndexOf("Sum of Invoice Amount")
         Assert.Equal("Closed=25;Open=150", Groups(frm.ctlChart))
         Assert.Equal("Bar Chart", frm.ctlChart.ChartType)
         frm.ctlChart.btnPieChart.PerformClick()
-        frm.Dispose()
-        frm = New fChart
-        frm.LoadTableChart(appr, rows)
+        frm.Close()
+        page.tsButtons.Items("btnChart").PerformClick()
+        frm = Application.OpenForms.OfType(Of fChart).Single
         Assert.Equal("Pie Chart", frm.ctlChart.ChartType)
-        frm.Dispose()
+        frm.Close()
+        page.Close()
+        gApp.CloseAllAppObjects()
+        mData.SetCurrentDatabase("")
     End Sub
 
 End Class
