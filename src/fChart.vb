@@ -96,10 +96,7 @@ Friend Class fChart
 
     Private Sub ctlChart__RequestPrintData(ByRef chartTable As DataTable, ByVal printTitle As String, ByVal reportName As String) Handles ctlChart._RequestPrintData
         Try
-            Dim added As Boolean = False
-            Dim rpts As objSysReports = CType(gBase.ReferenceToTableObject(added, gBase._tblSysReports), objSysReports)
-            rpts.InitializeDesign()
-            rpts.RunChartReport(chartTable, reportName, printTitle, True)
+            gBase.NewSysReports().RunChartReport(chartTable, reportName, printTitle, True)
         Catch ex As Exception
             gLogs.WriteToLog(ex, True, "")
         End Try
