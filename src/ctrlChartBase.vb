@@ -173,6 +173,10 @@ Friend MustInherit Class ctrlChartBase
         Try
             topOffset = Math.Max(topOffset, 0)
             bmp = New Bitmap(Panel1.Width, Panel1.Height + topOffset)
+            ' ctrlCharts turns the size into inches for printing; Mono gives a new bitmap 0 DPI.
+            Using screen As Graphics = Panel1.CreateGraphics
+                bmp.SetResolution(If(screen.DpiX > 0, screen.DpiX, 96), If(screen.DpiY > 0, screen.DpiY, 96))
+            End Using
             Using g As Graphics = Graphics.FromImage(bmp)
                 g.Clear(Color.White)
                 g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias

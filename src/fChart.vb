@@ -29,6 +29,8 @@ Friend Class fChart
         Me.Controls.Add(ctlChart)
         Me.Controls.Add(pnlTop)
         ctlChart.ShowCloseButton = True
+        ' Temp images go to the program's temp folder, not ctrlCharts' default Documents\Charts (the home folder under Mono).
+        ctlChart.TempDirectory = gFiles.GetTempDirectory()
     End Sub
 
     ''' <summary>Charts the rows (a page's current rows) of the table, grouped by groupField ("" = the first filter field).</summary>
