@@ -63,8 +63,21 @@ Friend Class fPage
             For Each child As String In tbl._childTables.Split("|"c)
                 If child.Trim.Length > 0 Then AddPageButton(child.Trim.Replace("_", " "), AddressOf ChildButton_Click).Tag = child.Trim
             Next
+            AddPageButton("Chart", AddressOf btnChart_Click)
         End If
         ' The chart window and the reports menu add their buttons here with AddPageButton.
+        ' Reports menu: the reports filed under this table, single-record ones for the record shown.
+        Dim sngRpts As ArrayList = Nothing, fullRpts As ArrayList = Nothing
+        If Not isDialog AndAlso gBase.ActiveReports(sngRpts, fullRpts, tbl._tableName) Then
+            Dim mnuReports As New ToolStripDropDownButton("Reports") With {.Name = "btnReports"}
+            For Each title As String In sngRpts
+                mnuReports.DropDownItems.Add(title & " (this record)", Nothing, Sub() gBase.NewSysReports().RunReports(New ArrayList From {title}, Nothing, CurrentKeyID, tbl._tableName, True, False, "", False))
+            Next
+            For Each title As String In fullRpts
+                mnuReports.DropDownItems.Add(title, Nothing, Sub() gBase.NewSysReports().RunReports(Nothing, New ArrayList From {title}, "", tbl._tableName, True, False, "", False))
+            Next
+            tsButtons.Items.Add(mnuReports)
+        End If
 
         tbl._fPage = Me
         tbl._cFlds = cFlds
@@ -344,5 +357,12 @@ Friend Class fPage
     End Sub
 
 #End Region
+
+    ''' <summary>Opens the chart window for the page's current rows.</summary>
+    Private Sub btnChart_Click(sender As Object, e As EventArgs)
+        Dim frm As New fChart
+        frm.LoadTableChart(_tbl, _rows)
+        frm.Show(Me)
+    End Sub
 
 End Class

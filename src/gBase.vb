@@ -368,32 +368,92 @@ Friend Module gBase
     End Sub
 
     Friend Function ReadImageByKey(ByVal key As String) As String
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        ' Images (company logos) are kept in System_Attachments under Table_Name System_Settings,
+        ' keyed by Record_KeyID; the stored bytes are written to a temp file whose path is returned.
+        Try
+            Dim prms As New Dictionary(Of String, Object) From {{"@key", key}}
+            Dim tbl As DataTable = gData.ReadDataTable(mData.CurrentConnectionString, "SELECT File_Name, File_Data FROM System_Attachments WHERE Table_Name = 'System_Settings' AND Record_KeyID = @key AND IsDeleted = 'No'", "", "", "", "", "", "", "", 0, False, prms)
+            If tbl IsNot Nothing AndAlso tbl.Rows.Count > 0 AndAlso TypeOf tbl.Rows(0)("File_Data") Is Byte() Then
+                Dim imgFile As String = gFiles.CreateTempDirTempFile(System.IO.Path.GetExtension(tbl.Rows(0)("File_Name").ToString), key)
+                System.IO.File.WriteAllBytes(imgFile, tbl.Rows(0)("File_Data"))
+                Return imgFile
+            End If
+        Catch ex As Exception
+            gLogs.WriteToLog(ex, False, key)
+        End Try
+        Return ""
     End Function
 
     Friend Sub SaveImageByKey(ByVal key As String, ByVal filePath As String)
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        ' An empty path removes the stored image.
+        Dim prms As New Dictionary(Of String, Object) From {{"@key", key}}
+        gData.ExecuteUpdateQuery(mData.CurrentConnectionString, "DELETE FROM System_Attachments WHERE Table_Name = 'System_Settings' AND Record_KeyID = @key", False, False, prms)
+        If filePath.Length > 0 Then
+            prms.Add("@id", mData.CreateUniqueID())
+            prms.Add("@name", System.IO.Path.GetFileName(filePath))
+            prms.Add("@data", System.IO.File.ReadAllBytes(filePath))
+            prms.Add("@date", CDbl(Now.ToString("yyyyMMddHHmmss")))
+            gData.ExecuteUpdateQuery(mData.CurrentConnectionString, "INSERT INTO System_Attachments (KeyID, IsDeleted, Table_Name, Record_KeyID, File_Name, File_Data, EditDate) VALUES (@id, 'No', 'System_Settings', @key, @name, @data, @date)", False, False, prms)
+        End If
     End Sub
 
     Friend Function CompanyUseDate() As String
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        Return New objSysReports().CompanyUseDate()
     End Function
 
     Friend Function ReportsEmailSubjectTemplateRead(ByVal tableName As String) As String
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        Return New objSysReports().EmailSubjectTemplate(tableName)
     End Function
 
     Friend Function ReportsEmailFileNameTemplateRead(ByVal tableName As String) As String
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        Return New objSysReports().ReportFilenameTemplate(tableName)
     End Function
 
     Friend Function ActiveReports(ByRef singleReports As ArrayList, ByRef reports As ArrayList, ByVal tableName As String, Optional ByVal chartReportsOnly As Boolean = False) As Boolean
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        Return NewSysReports().ActiveReports(singleReports, reports, tableName, chartReportsOnly)
     End Function
 
     Friend Sub ShowCustomReportSettings()
-        Throw New NotImplementedException("Reports: catalogue, query builder, layout designer, preview, print, PDF export, batch print")
+        NewSysReports().ShowCustomReportSettings()
     End Sub
+
+    ''' <summary>Lookup_Type of the form editor's custom labels and visibility in System_Lookups.</summary>
+    Friend Const LKUP_CUSTOMOPTS As String = "CUSTOMOPTS"
+
+    ''' <summary>
+    ''' Stores the form editor's labels and visibility for a table and section: one System_Lookups row
+    ''' with Lookup_Type "CUSTOMOPTS", Field_Name = the section tag, Dependency_List = the field names
+    ''' and Lookup_Values = labels & line feed & visible (both pipe lists by field position).
+    ''' </summary>
+    Friend Function SaveCustomOptions(tableName As String, sectionTag As String, fldNames As String, labels As String, visible As String) As Boolean
+        Return SysSaveCustomSetting(LKUP_CUSTOMOPTS, tableName, If(sectionTag, ""), fldNames, New ArrayList From {If(labels, ""), If(visible, "")})
+    End Function
+
+    ''' <summary>Removes the stored custom labels and visibility, so the design's apply again.</summary>
+    Friend Function DeleteCustomOptions(tableName As String, sectionTag As String) As Boolean
+        Return SysSaveCustomSetting(LKUP_CUSTOMOPTS, tableName, If(sectionTag, ""), "", New ArrayList From {"DELETE"})
+    End Function
+
+    ''' <summary>The System_Lookups row of the type, table and field; Nothing when none (or no database).</summary>
+    Private Function LookupRowRead(ByVal lookupType As String, ByVal tableName As String, ByVal fieldName As String) As DataRow
+        Dim conn As String = mData.CurrentConnectionString
+        If conn.Length = 0 Then Return Nothing
+        Dim prms As New Dictionary(Of String, Object) From {{"@t", lookupType}, {"@tb", tableName}, {"@f", fieldName}}
+        Dim tbl As DataTable = gData.ReadDataTable(conn, "SELECT KeyID, Dependency_List, Lookup_Values FROM " & _tblSysLkups &
+                                                   " WHERE Lookup_Type = @t AND Table_Name = @tb AND Field_Name = @f AND " & mData.FILTER_ACTIVE,
+                                                   "", "", "", "", "", "", "", 0, False, prms)
+        If tbl Is Nothing OrElse tbl.Rows.Count = 0 Then Return Nothing
+        Return tbl.Rows(0)
+    End Function
+
+    ''' <summary>The pipe list's entries, padded with "" to the given count.</summary>
+    Private Function PadList(ByVal pipeList As String, ByVal count As Integer) As List(Of String)
+        Dim items As New List(Of String)(If(pipeList, "").Split("|"c))
+        Do While items.Count < count
+            items.Add("")
+        Loop
+        Return items
+    End Function
 
     ' The login state: set by LoginUser/LoginCurrentUser, cleared by LogoutUser.
     Private _loginIsLoggedIn As Boolean = False
@@ -488,44 +548,6 @@ Friend Module gBase
         Dim dt As DataTable = gData.ReadDataTable(mData.CurrentConnectionString, "SELECT KeyID FROM " & _tblSysSecurity &
                                                   " WHERE " & mData.FILTER_ACTIVE & " AND IFNULL(IsActive, 'Yes') <> 'No'", "", _tblSysSecurity, "", "", "", "", "", 1, False)
         Return dt Is Nothing OrElse dt.Rows.Count > 0
-    End Function
-
-    ''' <summary>Lookup_Type of the form editor's custom labels and visibility in System_Lookups.</summary>
-    Friend Const LKUP_CUSTOMOPTS As String = "CUSTOMOPTS"
-
-    ''' <summary>
-    ''' Stores the form editor's labels and visibility for a table and section: one System_Lookups row
-    ''' with Lookup_Type "CUSTOMOPTS", Field_Name = the section tag, Dependency_List = the field names
-    ''' and Lookup_Values = labels & line feed & visible (both pipe lists by field position).
-    ''' </summary>
-    Friend Function SaveCustomOptions(tableName As String, sectionTag As String, fldNames As String, labels As String, visible As String) As Boolean
-        Return SysSaveCustomSetting(LKUP_CUSTOMOPTS, tableName, If(sectionTag, ""), fldNames, New ArrayList From {If(labels, ""), If(visible, "")})
-    End Function
-
-    ''' <summary>Removes the stored custom labels and visibility, so the design's apply again.</summary>
-    Friend Function DeleteCustomOptions(tableName As String, sectionTag As String) As Boolean
-        Return SysSaveCustomSetting(LKUP_CUSTOMOPTS, tableName, If(sectionTag, ""), "", New ArrayList From {"DELETE"})
-    End Function
-
-    ''' <summary>The System_Lookups row of the type, table and field; Nothing when none (or no database).</summary>
-    Private Function LookupRowRead(ByVal lookupType As String, ByVal tableName As String, ByVal fieldName As String) As DataRow
-        Dim conn As String = mData.CurrentConnectionString
-        If conn.Length = 0 Then Return Nothing
-        Dim prms As New Dictionary(Of String, Object) From {{"@t", lookupType}, {"@tb", tableName}, {"@f", fieldName}}
-        Dim tbl As DataTable = gData.ReadDataTable(conn, "SELECT KeyID, Dependency_List, Lookup_Values FROM " & _tblSysLkups &
-                                                   " WHERE Lookup_Type = @t AND Table_Name = @tb AND Field_Name = @f AND " & mData.FILTER_ACTIVE,
-                                                   "", "", "", "", "", "", "", 0, False, prms)
-        If tbl Is Nothing OrElse tbl.Rows.Count = 0 Then Return Nothing
-        Return tbl.Rows(0)
-    End Function
-
-    ''' <summary>The pipe list's entries, padded with "" to the given count.</summary>
-    Private Function PadList(ByVal pipeList As String, ByVal count As Integer) As List(Of String)
-        Dim items As New List(Of String)(If(pipeList, "").Split("|"c))
-        Do While items.Count < count
-            items.Add("")
-        Loop
-        Return items
     End Function
 
     ''' <summary>Logs why a row was refused and, when asked, tells the user.</summary>
@@ -670,6 +692,13 @@ Friend Module gBase
         Dim n As Integer = gData.ExecuteUpdateQuery(conn, "UPDATE " & noteTable & " SET Note_Text = @n, EditDate = @d WHERE Table_Name = @t AND Record_KeyID = @k AND " & mData.FILTER_ACTIVE, False, False, prms)
         If n = 0 Then n = gData.ExecuteUpdateQuery(conn, "INSERT INTO " & noteTable & " (KeyID, IsDeleted, Table_Name, Record_KeyID, Note_Text, EditDate) VALUES (@id, 'No', @t, @k, @n, @d)", False, False, prms)
         Return n > 0
+    End Function
+
+    ''' <summary>A new report catalogue object (System_Reports) with its design loaded.</summary>
+    Friend Function NewSysReports() As objSysReports
+        Dim sysRpts As New objSysReports
+        sysRpts.InitializeDesign()
+        Return sysRpts
     End Function
 
 End Module
