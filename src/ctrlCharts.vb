@@ -97,14 +97,14 @@ Friend Class ctrlCharts
     Friend Property TempDirectory() As String
         Get
             ' The default folder is Documents\Charts\, created on first use. A folder set from
-            ' outside is not created here; it only gets a trailing backslash.
+            ' outside is not created here; it only gets a trailing separator.
             If _tempDirectory.Length = 0 Then
                 _tempDirectory = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
                 _tempDirectory = CheckSeparator(_tempDirectory)
                 _tempDirectory = _tempDirectory & "Charts\"
                 If Not IO.Directory.Exists(_tempDirectory) Then IO.Directory.CreateDirectory(_tempDirectory)
             End If
-            If Not _tempDirectory.EndsWith("\") Then _tempDirectory = _tempDirectory & "\"
+            _tempDirectory = CheckSeparator(_tempDirectory)
             Return _tempDirectory
         End Get
         Set(ByVal value As String)
