@@ -310,6 +310,8 @@ Friend MustInherit Class objTbl
         Dim prms As New Dictionary(Of String, Object) From {{"@key", keyID}}
         Dim n As Integer = gData.ExecuteUpdateQuery(TableConnection(), "UPDATE " & _tableName & " SET IsDeleted = 'Yes' WHERE " & _keyFld & " = @key", showMessages, False, prms)
         If n > 0 Then LoadNavigator(True, True)
+        ' A deleted child row changes the parent's sums too (objAppraisal's item count and total).
+        If n > 0 AndAlso _parentTable.Length > 0 Then NotifyParent(gBase.ReadFieldValueByKey(_tableName, _parentKeyFld, keyID, False))
         Return n > 0
     End Function
 

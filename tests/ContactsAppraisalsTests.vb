@@ -1,0 +1,156 @@
+Imports System.Reflection
+
+''' <summary>Contacts, appraisals and appraisal items through their own pages and table classes.</summary>
+Public Class ContactsAppraisalsTests
+    Implements IDisposable
+
+    Public Sub New()
+        Dim path As String = IO.Path.Combine(TestDb.NewDataFolder(), "Appraisals.sdb")
+        Assert.True(mData.CreateNewDatabase(path))
+        mData.SetCurrentDatabase(path)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        gApp.CloseAllAppObjects()
+        mData.SetCurrentDatabase("")
+    End Sub
+
+    ''' <summary>A contact typed into the Contacts page and saved; returns its navigator value (Contacts_ID).</summary>
+    Private Function SavedContact(ByVal firstName As String, ByVal lastName As String, ByVal company As String, ByVal contactType As String, ByVal city As String) As String
+        Dim page As fPage = gBase.OpenTablePageByName(gApp._tblContacts, "", False, "")
+        With page.cFlds
+            .SetFieldValue(firstName, "First_Name")
+            .SetFieldValue(lastName, "Last_Name")
+            .SetFieldValue(company, "Company_Name")
+            .SetFieldValue(contactType, "Contact_Type")
+            .SetFieldValue("1 High St", "Address")
+            .SetFieldValue(city, "City")
+        End With
+        Assert.True(page.SaveRecord(False))
+        Return page.SavedNavigatorValue
+    End Function
+
+    ''' <summary>Picks a value in a combo of the panel as the user does (SelectionChangeCommitted).</summary>
+    Private Sub Choose(ByVal page As fPage, ByVal fieldName As String, ByVal value As String)
+        Dim cbo As ComboBox = DirectCast(page.cFlds.FindMyControl(fieldName), ComboBox)
+        cbo.SelectedItem = value
+        GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(cbo, New Object() {EventArgs.Empty})
+    End Sub
+
+    Private Function ListOf(ByVal page As fPage, ByVal fieldName As String) As ArrayList
+        Dim idx As Integer
+        Return page.cFlds.GetListBoxValues(idx, fieldName)
+    End Function
+
+    Private Function KeyOf(ByVal contactsID As String) As String
+        Return gBase.ReadKeyByNavigatorValue(gApp._tblContacts, "Contacts_ID", contactsID, False)
+    End Function
+
+    <Fact>
+    Public Sub CustomerAndInsurerListsOfferOnlyTheirContactType()
+        Dim customer As String = SavedContact("Ann", "Lee", "Lee Ltd", "Customer", "York")
+        Dim insurer As String = SavedContact("Sam", "Cole", "Safe Insure", "Insurer", "Leeds")
+        Assert.Equal("Ann Lee - Lee Ltd", customer)
+        ' The Contacts page itself offers both types.
+        Dim contacts As fPage = gBase.OpenTablePageByName(gApp._tblContacts, "", False, "")
+        Assert.Contains("Insurer", ListOf(contacts, "Contact_Type").Cast(Of String))
+
+        Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
+        Assert.Contains(customer, ListOf(page, "Contacts_ID").Cast(Of String))
+        Assert.DoesNotContain(insurer, ListOf(page, "Contacts_ID").Cast(Of String))
+        Assert.Contains(insurer, ListOf(page, "InsurerID").Cast(Of String))
+        Assert.DoesNotContain(customer, ListOf(page, "InsurerID").Cast(Of String))
+    End Sub
+
+    <Fact>
+    Public Sub ChoosingCustomerAndInsurerFillsEachOnesKeyAndAddress()
+        Dim customer As String = SavedContact("Ann", "Lee", "Lee Ltd", "Customer", "York")
+        Dim insurer As String = SavedContact("Sam", "Cole", "Safe Insure", "Insurer", "Leeds")
+        Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
+
+        Choose(page, "Contacts_ID", customer)
+        Assert.Equal(KeyOf(customer), page.cFlds.GetFieldValue("Contacts_KeyID"))
+        Dim customerAddress As String = gBase.ReadFieldValueByKey(gApp._tblContacts, "Full_Address", KeyOf(customer), False)
+        Assert.StartsWith("1 High St, York", customerAddress)
+        Assert.Equal(customerAddress, page.cFlds.GetFieldValue("Customer_Address"))
+
+        Choose(page, "InsurerID", insurer)
+        Assert.Equal(KeyOf(insurer), page.cFlds.GetFieldValue("InsurerKeyID"))
+        Assert.StartsWith("1 High St, Leeds", page.cFlds.GetFieldValue("Insurer_Address"))
+        Assert.Equal(KeyOf(customer), page.cFlds.GetFieldValue("Contacts_KeyID"))
+        Assert.Equal(customerAddress, page.cFlds.GetFieldValue("Customer_Address"))
+    End Sub
+
+    <Fact>
+    Public Sub AddEditButtonPutsTheNewContactIntoTheField()
+        Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
+        ' The button opens a blank contact as a dialog; it is filled and saved as the user would.
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim dlg As fPage = Application.OpenForms.OfType(Of fPage).FirstOrDefault(Function(f) f.Modal)
+                                 If dlg Is Nothing Then Exit Sub
+                                 tmr.Stop()
+                                 dlg.cFlds.SetFieldValue("Kim", "First_Name")
+                                 dlg.cFlds.SetFieldValue("Ward", "Last_Name")
+                                 dlg.cFlds.SetFieldValue("Ward Co", "Company_Name")
+                                 dlg.cFlds.SetFieldValue("Insurer", "Contact_Type")
+                                 dlg.cFlds.SetFieldValue("Hull", "City")
+                                 dlg.DialogResult = If(dlg.SaveRecord(False), DialogResult.OK, DialogResult.Cancel)
+                             End Sub
+        tmr.Start()
+        DirectCast(page.cFlds.FindMyControl("btnAddInsurerID"), Button).PerformClick()
+        tmr.Dispose()
+        Assert.Equal("Kim Ward - Ward Co", page.cFlds.GetFieldValue("InsurerID"))
+        Assert.Equal(KeyOf("Kim Ward - Ward Co"), page.cFlds.GetFieldValue("InsurerKeyID"))
+        Assert.Contains("Hull", page.cFlds.GetFieldValue("Insurer_Address"))
+        Assert.Contains("Kim Ward - Ward Co", ListOf(page, "InsurerID").Cast(Of String))
+        Assert.Equal("", page.cFlds.GetFieldValue("Contacts_KeyID"))
+    End Sub
+
+    <Fact>
+    Public Sub ItemsGiveTheAppraisalItsCountAndTotalValue()
+        Dim customer As String = SavedContact("Ann", "Lee", "Lee Ltd", "Customer", "York")
+        Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
+        Assert.Equal("Not Started", page.cFlds.GetFieldValue("Appraisal_Status"))
+        Choose(page, "Contacts_ID", customer)
+        page.cFlds.SetFieldValue("Silver", "Appraisal_Title")
+        page.cFlds.SetFieldValue("Cutlery", "Appraisal_Description")
+        Assert.True(page.SaveRecord(False))
+        Dim keyID As String = page.CurrentKeyID
+        Assert.Equal("100000", page.cFlds.GetFieldValue("Reference_No"))
+
+        Dim items As fPage = page.OpenChildPage(gApp._tblAppraisalItems)
+        For Each it As String() In {New String() {"Spoon", "2", "10.00"}, New String() {"Fork", "1", "5.00"}}
+            items.NewRecord()
+            items.cFlds.SetFieldValue(it(0), "Item_Name")
+            items.cFlds.SetFieldValue(it(1), "Item_Quantity")
+            items.cFlds.SetFieldValue(it(2), "Item_Value")
+            Assert.True(items.SaveRecord(False))
+        Next
+        Assert.Equal("2", items.cFlds.GetFieldValue("Item_No"))
+        Assert.Equal("3", page.cFlds.GetFieldValue("Number_of_Items"))
+        Assert.Equal(FormatNumber(15, 2), page.cFlds.GetFieldValue("Total_Value"))
+        Dim stored As DataRow = page.TableObject.ReadDataRow(keyID)
+        Assert.Equal(3, CInt(stored("Number_of_Items")))
+        Assert.Equal(15.0, CDbl(stored("Total_Value")))
+
+        ' Deleting the second item (quantity 1, value 5.00) updates both, on screen and stored.
+        Assert.True(items.DeleteRecord(False))
+        Assert.Equal("2", page.cFlds.GetFieldValue("Number_of_Items"))
+        Assert.Equal(FormatNumber(10, 2), page.cFlds.GetFieldValue("Total_Value"))
+        stored = page.TableObject.ReadDataRow(keyID)
+        Assert.Equal(2, CInt(stored("Number_of_Items")))
+        Assert.Equal(10.0, CDbl(stored("Total_Value")))
+    End Sub
+
+    <Fact>
+    Public Sub AppraisalWithoutItsRequiredFieldsIsRefused()
+        SavedContact("Ann", "Lee", "Lee Ltd", "Customer", "York")
+        Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
+        page.cFlds.SetFieldValue("Silver", "Appraisal_Title")
+        Assert.False(page.SaveRecord(False))
+        Assert.Equal("", page.CurrentKeyID)
+        Assert.Equal(0, page.TableObject.ReadTableData(False, 0, mData.FILTER_ACTIVE, "").Rows.Count)
+    End Sub
+
+End Class
