@@ -153,4 +153,37 @@ Public Class ContactsAppraisalsTests
         Assert.Equal(0, page.TableObject.ReadTableData(False, 0, mData.FILTER_ACTIVE, "").Rows.Count)
     End Sub
 
+    <Fact>
+    Public Sub WizardListsReachContactsAndTheirNotesPage()
+        gBase.SysSaveCustomSetting(gBase.LKUP_FILLIST, gApp._tblContacts, "County", "", New ArrayList From {"Kent", "Essex"})
+        gBase.SysSaveCustomSetting(gBase.LKUP_FILLIST, gApp._tblContactNotes, "Communication_Type", "", New ArrayList From {"Phone"})
+        Dim customer As String = SavedContact("Ann", "Lee", "Lee Ltd", "Customer", "York")
+        Dim contacts As fPage = gBase.OpenTablePageByName(gApp._tblContacts, "", False, "")
+        Assert.Equal({"Kent", "Essex"}, ListOf(contacts, "County").Cast(Of String).ToArray)
+        Assert.True(contacts.ShowRecord(KeyOf(customer)))
+
+        Dim notes As fPage = contacts.OpenChildPage(gApp._tblContactNotes)
+        Assert.Equal({"Phone"}, ListOf(notes, "Communication_Type").Cast(Of String).ToArray)
+        Assert.Equal(customer, notes.cFlds.GetFieldValue("Contacts_ID"))
+        notes.cFlds.SetFieldValue("Phone", "Communication_Type")
+        notes.cFlds.SetFieldValue("Valuation call", "Note_Subject")
+        Assert.True(notes.SaveRecord(False))
+        Assert.Equal(KeyOf(customer), gBase.ReadFieldValueByKey(gApp._tblContactNotes, "Contacts_KeyID", notes.CurrentKeyID, False))
+    End Sub
+
+    <Fact>
+    Public Sub StickyNotesButtonKeepsTheAppraisalsNote()
+        Dim customer As String = SavedContact("Ann", "Lee", "Lee Ltd", "Customer", "York")
+        Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
+        Choose(page, "Contacts_ID", customer)
+        page.cFlds.SetFieldValue("Silver", "Appraisal_Title")
+        page.cFlds.SetFieldValue("Cutlery", "Appraisal_Description")
+        Assert.True(page.SaveRecord(False))
+        page.tsButtons.Items("btnStickyNotes").PerformClick()
+        Dim note As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Text = "Sticky Note")
+        note.Controls(0).Text = "Call back Friday"
+        note.Close()
+        Assert.Equal("Call back Friday", gBase.ReadSystemNote(gApp.StickyNoteTable, gApp._tblAppraisals, page.CurrentKeyID))
+    End Sub
+
 End Class
