@@ -114,6 +114,8 @@ Friend Class fPage
             _split.SplitterDistance = Math.Min(380, Math.Max(50, Me.ClientSize.Width \ 3))
         Catch
         End Try
+        ' Mono binds the grid only once its window exists; the list loaded in New shows no rows.
+        ReloadGrid()
     End Sub
 
     Private Sub fPage_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
