@@ -295,6 +295,9 @@ Class objAppraisal
                 "Appraisal_Items WHERE Appraisals_KeyID = '" & safeKeyID & "' AND IsDeleted = 'No'"
             Dim tbl As DataTable = gData.ReadDataTable(_connString, sSQL, "", "", "", "", "", "", "", 0, False)
             If tbl Is Nothing Then Exit Sub
+            ' With no active items left the sums are NULL; they count as 0.
+            If tbl.Rows(0)("itemCount") Is DBNull.Value Then tbl.Rows(0)("itemCount") = 0
+            If tbl.Rows(0)("totalValue") Is DBNull.Value Then tbl.Rows(0)("totalValue") = 0
 
             Dim itemCount As String = _cFlds.GetFieldValue("Number_of_Items")
             Dim totalValue As String = _cFlds.GetFieldValue("Total_Value")

@@ -141,6 +141,11 @@ Public Class ContactsAppraisalsTests
         stored = page.TableObject.ReadDataRow(keyID)
         Assert.Equal(2, CInt(stored("Number_of_Items")))
         Assert.Equal(10.0, CDbl(stored("Total_Value")))
+        ' With no active items left both are 0.
+        Assert.True(items.ShowRecord(items.CurrentRows.Rows(0)("KeyID").ToString))
+        Assert.True(items.DeleteRecord(False))
+        Assert.Equal("0", page.cFlds.GetFieldValue("Number_of_Items"))
+        Assert.Equal(FormatNumber(0, 2), page.cFlds.GetFieldValue("Total_Value"))
     End Sub
 
     <Fact>
