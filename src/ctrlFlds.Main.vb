@@ -349,6 +349,8 @@ Partial Class ctrlFlds
             ElseIf TypeOf ctrl Is WebBrowser Then
                 DirectCast(ctrl, WebBrowser).DocumentText = value
             Else
+                ' Mono keeps a combo's selection when its text is set, so picking that item again would not show it.
+                If TypeOf ctrl Is ComboBox Then DirectCast(ctrl, ComboBox).SelectedIndex = -1
                 ctrl.Text = value
                 If TypeOf ctrl Is ComboBox Then _comboValues(fieldName) = value
             End If

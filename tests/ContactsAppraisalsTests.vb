@@ -191,4 +191,26 @@ Public Class ContactsAppraisalsTests
         Assert.Equal("Call back Friday", gBase.ReadSystemNote(gApp.StickyNoteTable, gApp._tblAppraisals, page.CurrentKeyID))
     End Sub
 
+    <Fact>
+    Public Sub ItemsPageOffersActiveAppraisalsAndTakesTheChosenOnesKey()
+        Dim customer As String = SavedContact("Ann", "Lee", "Lee Ltd", "Customer", "York")
+        Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
+        Dim ids As New List(Of String)
+        For Each title As String In {"Silver", "Brass"}
+            page.NewRecord()
+            Choose(page, "Contacts_ID", customer)
+            page.cFlds.SetFieldValue(title, "Appraisal_Title")
+            page.cFlds.SetFieldValue("Cutlery", "Appraisal_Description")
+            Assert.True(page.SaveRecord(False))
+            ids.Add(page.cFlds.GetFieldValue("Appraisals_ID"))
+        Next
+        Assert.True(page.DeleteRecord(False))
+        Dim keepKey As String = gBase.ReadKeyByNavigatorValue(gApp._tblAppraisals, "Appraisals_ID", ids(0), False)
+
+        Dim items As fPage = gBase.OpenTablePageByName(gApp._tblAppraisalItems, "", False, "")
+        Assert.Equal({ids(0)}, ListOf(items, "Appraisals_ID").Cast(Of String).ToArray)
+        Choose(items, "Appraisals_ID", ids(0))
+        Assert.Equal(keepKey, items.cFlds.GetFieldValue("Appraisals_KeyID"))
+    End Sub
+
 End Class
