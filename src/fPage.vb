@@ -133,7 +133,8 @@ Friend Class fPage
             _split.SplitterDistance = Math.Min(GRID_WIDTH, Math.Max(50, Me.ClientSize.Width \ 3))
         Catch
         End Try
-        ReloadGrid() ' the list loaded before the window had its handle shows only after a reload
+        ' Mono binds the grid only once its window exists; the list loaded in New shows no rows.
+        ReloadGrid()
     End Sub
 
     Private Sub fPage_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
