@@ -686,7 +686,7 @@ Friend Class ctrlCharts
                 Clipboard.SetImage(bitMap)
                 ' The beep is the only confirmation that the copy happened.
                 Beep()
-                bitMap.Dispose()
+                ' The clipboard keeps this bitmap (Mono serves it when another program pastes), so it stays undisposed.
             End If
         Catch ex As Exception
             RaiseEvent _RequestLogError("Copy Image To Clipboard", ex.Message & vbNewLine & ex.ToString)

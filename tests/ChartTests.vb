@@ -81,6 +81,38 @@ Public Class ChartTests
     End Sub
 
     <Fact>
+    Public Sub CopyChartLeavesAReadableImageOnTheClipboard()
+        Dim chart As ctrlCharts = LoadChart("COUNT", "Bar Chart", False)
+        chart.miCopyChart.PerformClick()
+        ' Under Mono the clipboard keeps the bitmap and serialises it whenever the clipboard is read (here, or by
+        ' another program pasting); a disposed bitmap makes that throw and ends the program.
+        Assert.NotNull(Clipboard.GetDataObject())
+        chart.ParentForm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub PrintMenuHandsTheChartImageToThePrintPath()
+        Dim path As String = IO.Path.Combine(TestDb.NewDataFolder(), "Charts.sdb")
+        Assert.True(mData.CreateNewDatabase(path))
+        mData.SetCurrentDatabase(path)
+        Dim chart As ctrlCharts = LoadChart("COUNT", "Pie Chart", False)
+        Dim printed As DataTable = Nothing, report As String = ""
+        AddHandler chart._RequestPrintData, Sub(ByRef tbl As DataTable, title As String, reportName As String)
+                                                printed = tbl
+                                                report = reportName
+                                            End Sub
+        chart.miPrintChart.DropDownItems.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Chart Report").PerformClick()
+        Assert.Equal("Chart Report", report)
+        Assert.Equal("Amounts", printed.Rows.Cast(Of DataRow).Single()("ChartTitle"))
+        Using img As Image = Image.FromStream(New IO.MemoryStream(CType(printed.Rows(0)("ChartImage"), Byte())))
+            Assert.True(img.Width > 0)
+        End Using
+        chart.ParentForm.Dispose()
+        gApp.CloseAllAppObjects()
+        mData.SetCurrentDatabase("")
+    End Sub
+
+    <Fact>
     Public Sub PageChartButtonChartsThePageRowsAndRemembersTheChartType()
         Dim path As String = IO.Path.Combine(TestDb.NewDataFolder(), "Charts.sdb")
         Assert.True(mData.CreateNewDatabase(path))
