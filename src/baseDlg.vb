@@ -5,7 +5,7 @@
 Friend Class baseDlg
     Inherits System.Windows.Forms.Form
 
-    Friend _backcolorDark As Color = Color.FromArgb(99, 150, 41)
+    Friend _backcolorDark As Color = SystemColors.Control
     Friend _isClosing As Boolean = False
     Friend _isLoaded As Boolean = False
 

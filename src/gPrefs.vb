@@ -56,7 +56,7 @@ Friend Module gPrefs
 
     Friend ReadOnly Property PrefFormBackColor As Color
         Get
-            Return ColorPref("FormBackColor", Color.FromArgb(99, 150, 41))
+            Return ColorPref("FormBackColor", SystemColors.Control)
         End Get
     End Property
 
