@@ -177,4 +177,9 @@ Friend Class baseMain
         Next
     End Sub
 
+    Private Sub baseMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        ' fMain.OpenPage puts the window back at this place on the next start (gForms.LocateMe).
+        If _isLoaded Then gForms.LocateMeSave(Me, "")
+    End Sub
+
 End Class

@@ -7,8 +7,8 @@ Friend Class dlgLogin
 
     Friend WithEvents txtUser As New TextBox
     Friend WithEvents txtPassword As New TextBox With {.UseSystemPasswordChar = True}
-    Friend WithEvents btnOK As New Button With {.Text = "Login"}
-    Friend WithEvents btnCancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel}
+    Friend WithEvents btnOK As New Button With {.Text = "Login", .BackColor = SystemColors.Control}
+    Friend WithEvents btnCancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel, .BackColor = SystemColors.Control}
     Friend lblMessage As New Label With {.AutoSize = False, .ForeColor = Color.Yellow}
 
     Public Sub New()

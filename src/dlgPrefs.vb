@@ -17,8 +17,8 @@ Friend Class dlgPrefs
     Friend chkBackupCloud As New CheckBox With {.Text = "Back up the database to the cloud folder on close"}
     Friend txtCloudFolder As New TextBox
     Friend WithEvents btnCloudFolder As New Button With {.Text = "..."}
-    Friend WithEvents btnOK As New Button With {.Text = "OK"}
-    Friend btnCancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel}
+    Friend WithEvents btnOK As New Button With {.Text = "OK", .BackColor = SystemColors.Control}
+    Friend btnCancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel, .BackColor = SystemColors.Control}
 
     Public Sub New()
         MyBase.New()

@@ -79,7 +79,7 @@ Friend Module gApp
     ''' <summary>Asks for a licence key and sends it to the licence server (see RegisterLicenseKey).</summary>
     Friend Sub RegisterLicense()
         Try
-            Dim key As String = InputBox("Enter the licence key you received with your purchase.", "Register License", "").Trim
+            Dim key As String = InputBox("Enter your licence key:", "Register License", "").Trim
             If key.Length > 0 Then RegisterLicenseKey(key, True)
         Catch ex As Exception
             gLogs.WriteToLog(ex, True, "")
