@@ -72,6 +72,8 @@ Public Class MainWindowTests
         gPrefs.UserPrefSave("License", "FirstRunDate", Today.AddDays(-18).ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture))
         frm.RegisterLicenseShowMenu()
         Assert.Equal("TRIAL VERSION" & vbCrLf & "12 Days Remaining", frm.lblLicense.Text)
+        ' Tall enough for both lines (Mono draws no line that does not fully fit).
+        Assert.True(frm.lblLicense.Height >= TextRenderer.MeasureText(frm.lblLicense.Text, frm.lblLicense.Font).Height)
         gPrefs.UserPrefSave("License", "FirstRunDate", Today.AddDays(-31).ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture))
         frm.RegisterLicenseShowMenu()
         Assert.Equal("TRIAL VERSION" & vbCrLf & "Is Expired", frm.lblLicense.Text)
