@@ -36,8 +36,8 @@ Friend Class ctrlCustomOpts
 
     ''' <summary>
     ''' Lists every field the design shows (fldVisibleDef "x") with a text box for its label and a
-    ''' check box for its visibility. A field whose required marker is "x" (without "nh") must stay
-    ''' on the form, so its check box is locked on.
+    ''' check box for its visibility. A required field (marker "x", with or without "nh") must stay on
+    ''' the form, as the page still asks for its value, so its check box is locked on.
     ''' </summary>
     Friend Sub LoadFormEditorControls(ByVal fldNames As String, ByVal fldLabelsDef As String, ByVal fldVisibleDef As String,
                                       ByVal fldGroups As String, ByVal fldRequired As String, ByVal fldLabels As String,
@@ -76,7 +76,7 @@ Friend Class ctrlCustomOpts
                 pnlFields.Controls.Add(New Label With {.Text = fld.Replace("_", " "), .AutoSize = True, .Location = New Point(8, y + 4)})
                 Dim txt As New TextBox With {.Name = "txt" & fld, .Text = _labels(idx), .Width = 255, .Location = New Point(200, y)}
                 Dim chk As New CheckBox With {.Name = "chk" & fld, .Checked = (_visible(idx) = "x"), .AutoSize = True, .Location = New Point(478, y + 3)}
-                If required(idx) = "x" Then
+                If required(idx).Contains("x") Then
                     ' required and not allowed to be hidden
                     chk.Checked = True
                     chk.Enabled = False

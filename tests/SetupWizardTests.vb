@@ -173,9 +173,13 @@ Public Class SetupWizardTests
     Public Sub FormEditorLocksVisibilityOfFieldsThatMustShow()
         TestDb.NewDataFolder()
         Using opts As New ctrlCustomOpts
-            opts.LoadFormEditorControls("KeyID|Code|Note", "Key|Code|Note", "|x|x", "", "", "Key|Code|Note", "|x|x", "|x|xnh", "T", "", "T")
+            opts.LoadFormEditorControls("KeyID|Code|Name|Note", "Key|Code|Name|Note", "|x|x|x", "", "", "Key|Code|Name|Note", "|x||x", "|x|xnh|", "T", "", "T")
             Assert.Empty(opts.Controls.Find("chkKeyID", True))
             Assert.False(opts.Controls.Find("chkCode", True)(0).Enabled)
+            ' a required field the form stores as hidden is shown and locked, or the page could not save
+            Dim chkName As CheckBox = CType(opts.Controls.Find("chkName", True)(0), CheckBox)
+            Assert.False(chkName.Enabled)
+            Assert.True(chkName.Checked)
             Assert.True(opts.Controls.Find("chkNote", True)(0).Enabled)
         End Using
     End Sub
