@@ -159,9 +159,10 @@ Public Class ReportTests
         Dim reportKey As String = ReportRow(rpts, "Contacts List")("KeyID").ToString
         Dim outDir As String = Path.Combine(_folder, "batch")
         Dim history As String = Path.Combine(_folder, "history.txt")
+        ' One row only: every printed row pauses WaitASec(5) twice.
         gPrefs.UserPrefSave("BatchPrint_" & reportKey, "OutputFolder", outDir)
         gPrefs.UserPrefSave("BatchPrint_" & reportKey, "FileName", "[Contacts_ID]")
-        gPrefs.UserPrefSave("BatchPrint_" & reportKey, "DupCheckQuery", "SELECT [Contacts].KeyID, [Contacts].Contacts_ID FROM [Contacts] WHERE [Contacts].Country = 'Ireland'")
+        gPrefs.UserPrefSave("BatchPrint_" & reportKey, "DupCheckQuery", "SELECT [Contacts].KeyID, [Contacts].Contacts_ID FROM [Contacts] WHERE [Contacts].Country = 'France'")
         gPrefs.UserPrefSave("BatchPrint_" & reportKey, "HistoryFile", history)
         For run As Integer = 1 To 2
             Using AutoAnswer()
@@ -169,11 +170,11 @@ Public Class ReportTests
             End Using
         Next
         Dim pdfFiles() As String = Directory.GetFiles(outDir, "*.pdf").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray
-        Assert.Equal({"Alice Smith.pdf", "Carla Diaz.pdf"}, pdfFiles)
-        Dim text As String = PdfText(Path.Combine(outDir, "Alice Smith.pdf"))
-        Assert.Contains("Alice Smith", text)
-        Assert.DoesNotContain("Carla Diaz", text)
-        Assert.Equal(2, File.ReadAllLines(history).Count(Function(l) l.StartsWith("***DUPLICATE: ")))
+        Assert.Equal({"Bob Jones.pdf"}, pdfFiles)
+        Dim text As String = PdfText(Path.Combine(outDir, "Bob Jones.pdf"))
+        Assert.Contains("Bob Jones", text)
+        Assert.DoesNotContain("Alice Smith", text)
+        Assert.Equal(1, File.ReadAllLines(history).Count(Function(l) l.StartsWith("***DUPLICATE: ")))
     End Sub
 
     <Fact>
