@@ -217,6 +217,8 @@ Partial Class ctrlFlds
             If code.StartsWith("txt-btn") Then sideButton = "btnBrowse"
             If code = "txt-clr" Then sideButton = "btnColor"
             AddHandler txt.Leave, AddressOf FieldTextLeave
+            ' An empty menu keeps Mono's own text menu from hiding the defaults menu of DefaultValueAdd.
+            txt.ContextMenu = New ContextMenu
             ctrl = txt
         End If
         With ctrl
@@ -461,6 +463,14 @@ Partial Class ctrlFlds
         If _isLoading Then Exit Sub
         Dim cbo As ComboBox = DirectCast(sender, ComboBox)
         ComboValueChosen(cbo.Name, If(cbo.SelectedItem IsNot Nothing, cbo.SelectedItem.ToString, cbo.Text))
+    End Sub
+
+    ''' <summary>Reports every combo whose text changed unreported (picked by keyboard or typed, then saved without leaving it).</summary>
+    Friend Sub CommitComboValues()
+        For Each fld As String In _fieldCodes.Keys
+            Dim cbo As ComboBox = TryCast(FieldControl(fld), ComboBox)
+            If cbo IsNot Nothing Then FieldComboLeave(cbo, EventArgs.Empty)
+        Next
     End Sub
 
     Private Sub FieldComboLeave(sender As Object, e As EventArgs)

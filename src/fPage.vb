@@ -233,6 +233,8 @@ Friend Class fPage
             End If
             Dim userDefault As String = gPrefs.UserPrefRead(DefaultsSection(), names(i))
             If userDefault.Length > 0 Then cFlds.SetFieldValue(userDefault, names(i))
+            ' A default in a cbo-refresh field fills its key and address as a choice would.
+            If userDefault.Length > 0 Then cFlds__ComboBoxValueChanged(names(i), userDefault)
         Next
         If _tbl._parentTable.Length > 0 AndAlso _tbl._parentRecordKeyID.Length > 0 Then
             cFlds.SetFieldValue(_tbl._parentRecordKeyID, _tbl._parentKeyFld)
@@ -244,6 +246,7 @@ Friend Class fPage
     ''' <summary>Saves the panel's record (new or changed) and shows it as stored.</summary>
     Friend Function SaveRecord(Optional ByVal promptUser As Boolean = True) As Boolean
         Dim dRow As DataRow = Nothing
+        cFlds.CommitComboValues()
         If Not _tbl.ReadRowFromForm(cFlds, dRow) Then Return False
         Dim isNew As Boolean = CurrentKeyID.Length = 0
         If _tbl.SaveDataRow(dRow, isNew, promptUser, True) <= 0 Then Return False

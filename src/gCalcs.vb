@@ -98,7 +98,9 @@ Friend Module gCalcs
                 Dim expr As String = FillTemplate(dRow, names, types, arg, FillMode.Number)
                 Return CDbl(Math.Round(CDec(New DataTable().Compute(expr, "")), 2, MidpointRounding.AwayFromZero))
             Case "@TEXT"
-                Return FillTemplate(dRow, names, types, arg, FillMode.DisplayText)
+                ' Empty parts drop their separators: "York,  , " gives "York", "Kim Ward - " gives "Kim Ward".
+                Dim txt As String = Regex.Replace(FillTemplate(dRow, names, types, arg, FillMode.DisplayText), ",[ ,]*,", ",")
+                Return Regex.Replace(Regex.Replace(txt, " {2,}", " "), "^(\s|,|-\s)+|(\s|,|\s-)+$", "")
             Case "@LEFTDASH"
                 Dim txt As String = FillTemplate(dRow, names, types, arg, FillMode.DisplayText)
                 Dim dash As Integer = txt.IndexOf(" - ")

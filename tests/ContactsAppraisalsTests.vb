@@ -82,6 +82,34 @@ Public Class ContactsAppraisalsTests
     End Sub
 
     <Fact>
+    Public Sub CustomerPickedByKeyboardIsKeptWhenSavedWithoutLeavingTheList()
+        Dim customer As String = SavedContact("Ann", "Lee", "Lee Ltd", "Customer", "York")
+        Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
+        page.cFlds.SetFieldValue("Silver", "Appraisal_Title")
+        page.cFlds.SetFieldValue("Cutlery", "Appraisal_Description")
+        ' The arrow keys select an item without SelectionChangeCommitted; Save does not leave the combo.
+        DirectCast(page.cFlds.FindMyControl("Contacts_ID"), ComboBox).SelectedItem = customer
+        Assert.True(page.SaveRecord(False))
+        Dim stored As DataRow = page.TableObject.ReadDataRow(page.CurrentKeyID)
+        Assert.Equal(KeyOf(customer), stored("Contacts_KeyID").ToString)
+        Assert.StartsWith("1 High St, York", stored("Customer_Address").ToString)
+    End Sub
+
+    <Fact>
+    Public Sub DefaultInsurerFillsItsKeyAndAddressInTheNextRecord()
+        Dim insurer As String = SavedContact("Sam", "Cole", "Safe Insure", "Insurer", "Leeds")
+        Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
+        Choose(page, "InsurerID", insurer)
+        Dim cbo As Control = page.cFlds.FindMyControl("InsurerID")
+        GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(cbo, New Object() {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
+        page.cFlds.miDefaultSet.PerformClick()
+        page.NewRecord()
+        Assert.Equal(insurer, page.cFlds.GetFieldValue("InsurerID"))
+        Assert.Equal(KeyOf(insurer), page.cFlds.GetFieldValue("InsurerKeyID"))
+        Assert.StartsWith("1 High St, Leeds", page.cFlds.GetFieldValue("Insurer_Address"))
+    End Sub
+
+    <Fact>
     Public Sub AddEditButtonPutsTheNewContactIntoTheField()
         Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
         ' The button opens a blank contact as a dialog; it is filled and saved as the user would.

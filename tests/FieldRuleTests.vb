@@ -94,6 +94,25 @@ Public Class FieldRuleTests
     End Sub
 
     <Fact>
+    Public Sub TextDropsTheSeparatorsOfEmptyParts()
+        NewDb()
+        Dim con As objTbl = Design(New objContacts)
+        Dim row As DataRow = con._newTbl.NewRow
+        row("KeyID") = mData.CreateUniqueID()
+        row("First_Name") = "Kim"
+        row("Last_Name") = "Ward"
+        row("City") = "Hull"
+        Assert.True(con.ValidateDataRow(row, True, False))
+        Assert.Equal("Kim Ward", row("Contacts_ID"))
+        Assert.Equal("Hull", row("Full_Address"))
+        Dim app As objTbl = Design(New objAppraisal)
+        Dim appRow As DataRow = NewAppraisal(app)
+        appRow("Contacts_ID") = row("Contacts_ID")
+        Assert.True(app.ValidateDataRow(appRow, True, False))
+        Assert.Equal("Kim Ward", appRow("Customer_Name"))
+    End Sub
+
+    <Fact>
     Public Sub Number2SubtractsAndRounds()
         NewDb()
         Dim app As objTbl = Design(New objAppraisal)

@@ -116,6 +116,8 @@ Public Class RecordPageTests
     Public Sub DefaultValueSetByRightClickFillsTheNextNewRecord()
         Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
         Dim fld As Control = page.cFlds.FindMyControl("Appraised_By")
+        ' An empty menu of its own: Mono's text menu would otherwise hide the defaults menu.
+        Assert.Empty(fld.ContextMenu.MenuItems)
         fld.Text = "Jane"
         GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(fld, New Object() {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
         page.cFlds.miDefaultSet.PerformClick()
