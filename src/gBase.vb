@@ -54,14 +54,7 @@ Friend Module gBase
         Try
             Dim connStr As String = mData.CurrentConnectionString
             If connStr.Length = 0 Then Return ""
-            Dim sql As String = "SELECT name FROM sqlite_master WHERE type IN ('table'" & If(includeViews, ", 'view'", "") & ") AND name NOT LIKE 'sqlite_%' ORDER BY name"
-            Dim tbl As DataTable = gData.ReadDataTable(connStr, sql)
-            If tbl Is Nothing Then Return ""
-            Dim names As New List(Of String)
-            For Each rw As DataRow In tbl.Rows
-                names.Add(rw(0).ToString)
-            Next
-            Return String.Join("|", names)
+            Return mData.ReadTableList(connStr, includeViews)
         Catch ex As Exception
             gLogs.WriteToLog(ex, False, "")
             Return ""

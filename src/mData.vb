@@ -611,9 +611,10 @@ Friend Module mData
         Return True
     End Function
 
-    ''' <summary>Pipe list of the tables in a database; "" when it cannot be read.</summary>
-    Private Function ReadTableList(ByVal connStr As String) As String
-        Dim tbl As DataTable = gData.ReadDataTable(connStr, "SELECT name FROM sqlite_master WHERE type = 'table'")
+    ''' <summary>Pipe list of the tables (and views when asked) in a database, by name; "" when it cannot be read.</summary>
+    Friend Function ReadTableList(ByVal connStr As String, Optional ByVal includeViews As Boolean = False) As String
+        Dim sql As String = "SELECT name FROM sqlite_master WHERE type IN ('table'" & If(includeViews, ", 'view'", "") & ") AND name NOT LIKE 'sqlite_%' ORDER BY name"
+        Dim tbl As DataTable = gData.ReadDataTable(connStr, sql)
         If tbl Is Nothing Then Return ""
         Dim names As New List(Of String)
         For Each rw As DataRow In tbl.Rows
