@@ -26,14 +26,9 @@ Friend Class dlgQueryBuilder
             txtCalc.Text = calcQuery
             txtGroup.Text = groupQuery
             cboKeyField.Text = keyField
-            Dim tbls As DataTable = Nothing
             If dbType.Length = 0 OrElse dbType = mData.FileTypeSQLite Then
-                tbls = gData.ReadDataTable(connStr, "SELECT name FROM sqlite_master WHERE type IN ('table','view') AND name NOT LIKE 'sqlite_%' ORDER BY name")
-            End If
-            If tbls IsNot Nothing Then
-                For Each rw As DataRow In tbls.Rows
-                    cboTable.Items.Add(rw("name").ToString)
-                Next
+                Dim tbls As String = mData.ReadTableList(connStr, True)
+                If tbls.Length > 0 Then cboTable.Items.AddRange(tbls.Split("|"c))
             End If
             If query.Length > 0 Then
                 Dim tbl As String = mData.ReadTableNameFromQuery(query)
