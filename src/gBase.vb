@@ -385,7 +385,7 @@ Friend Module gBase
             prms.Add("@id", mData.CreateUniqueID())
             prms.Add("@name", System.IO.Path.GetFileName(filePath))
             prms.Add("@data", System.IO.File.ReadAllBytes(filePath))
-            prms.Add("@date", CDbl(Now.ToString("yyyyMMddHHmmss")))
+            prms.Add("@date", gCalcs.EditDateNumber())
             gData.ExecuteUpdateQuery(mData.CurrentConnectionString, "INSERT INTO System_Attachments (KeyID, IsDeleted, Table_Name, Record_KeyID, File_Name, File_Data, EditDate) VALUES (@id, 'No', 'System_Settings', @key, @name, @data, @date)", False, False, prms)
         End If
     End Sub
