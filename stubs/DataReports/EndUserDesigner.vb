@@ -95,13 +95,6 @@ Namespace DataReports.Design.UserDesigner
             End Set
         End Property
 
-        ''' <summary>The data fields of the layout, in order.</summary>
-        Public ReadOnly Property LayoutFields As List(Of DataReports.ReportField)
-            Get
-                Return _fields
-            End Get
-        End Property
-
         Public Sub AddField(ByVal fieldName As String)
             If fieldName.Length = 0 OrElse _fields.Exists(Function(f) f.DataField = fieldName) Then Exit Sub
             _fields.Add(New DataReports.ReportField With {.DataField = fieldName, .Caption = fieldName.Replace("_", " ")})
