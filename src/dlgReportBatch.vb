@@ -92,7 +92,7 @@ Friend Class dlgReportBatch
             Dim tbl As String = mData.ReadTableNameFromQuery(dRow("Data_Query").ToString)
             Dim keyFld As String = dRow("Data_Key_Field").ToString
             If keyFld.Length = 0 Then keyFld = "KeyID"
-            If tbl.Length > 0 Then Return "SELECT [" & tbl & "]." & keyFld & " FROM [" & tbl & "] WHERE [" & tbl & "].IsDeleted = 'No'"
+            If tbl.Length > 0 Then Return "SELECT [" & tbl & "]." & keyFld & " FROM [" & tbl & "] WHERE [" & tbl & "]." & mData.FILTER_ACTIVE
         Catch ex As Exception
             gLogs.WriteToLog(ex, False)
         End Try
