@@ -337,7 +337,7 @@ Partial Class ctrlFlds
         Dim wasLoading As Boolean = _isLoading
         Try
             _isLoading = True
-            value = FormatFieldValue(If(value, ""), If(formatCode, ""))
+            value = gText.FormatDisplayText(value, formatCode)
             Dim ctrl As Control = FieldControl(fieldName)
             If ctrl Is Nothing Then
                 If _hiddenValues.ContainsKey(fieldName) Then _hiddenValues(fieldName) = value
@@ -363,19 +363,6 @@ Partial Class ctrlFlds
             _isLoading = wasLoading
         End Try
     End Sub
-
-    Private Function FormatFieldValue(ByVal value As String, ByVal formatCode As String) As String
-        If value.Length = 0 Then Return value
-        Select Case formatCode
-            Case "n0"
-                If IsNumeric(value) Then Return FormatNumber(CDbl(value), 0)
-            Case "n2"
-                If IsNumeric(value) Then Return FormatNumber(CDbl(value), 2)
-            Case "d"
-                If IsDate(value) Then Return CDate(value).ToShortDateString
-        End Select
-        Return value
-    End Function
 
     ''' <summary>Replaces the items of a combo or list-box field (the text of a combo is kept).</summary>
     Friend Sub FillComboListBox(ByVal list As IList, ByVal fieldName As String, ByVal b1 As Boolean, ByVal b2 As Boolean)
