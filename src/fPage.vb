@@ -199,10 +199,8 @@ Friend Class fPage
     Private Function CellText(ByVal v As Object, ByVal fmt As String, ByVal fldType As String) As String
         If v Is Nothing OrElse v Is DBNull.Value Then Return ""
         Dim s As String = v.ToString
-        If (fmt = "d" OrElse fldType.ToUpper = "DATETIME") AndAlso IsDate(s) Then Return CDate(s).ToShortDateString
-        If fmt = "n0" AndAlso IsNumeric(s) Then Return FormatNumber(CDbl(s), 0)
-        If fmt = "n2" AndAlso IsNumeric(s) Then Return FormatNumber(CDbl(s), 2)
-        Return s
+        If fldType.ToUpper = "DATETIME" AndAlso IsDate(s) Then fmt = "d"
+        Return gText.FormatDisplayText(s, fmt)
     End Function
 
     Private Function Item(ByVal arr() As String, ByVal idx As Integer) As String
