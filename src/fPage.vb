@@ -230,9 +230,11 @@ Friend Class fPage
                 cFlds.SetFieldValue(calc.Substring(9, calc.Length - 10), names(i))
             End If
             Dim userDefault As String = gPrefs.UserPrefRead(DefaultsSection(), names(i))
-            If userDefault.Length > 0 Then cFlds.SetFieldValue(userDefault, names(i))
-            ' A default in a cbo-refresh field fills its key and address as a choice would.
-            If userDefault.Length > 0 Then cFlds__ComboBoxValueChanged(names(i), userDefault)
+            If userDefault.Length > 0 Then
+                cFlds.SetFieldValue(userDefault, names(i))
+                ' A default in a cbo-refresh field fills its key and address as a choice would.
+                cFlds__ComboBoxValueChanged(names(i), userDefault)
+            End If
         Next
         If _tbl._parentTable.Length > 0 AndAlso _tbl._parentRecordKeyID.Length > 0 Then
             cFlds.SetFieldValue(_tbl._parentRecordKeyID, _tbl._parentKeyFld)
