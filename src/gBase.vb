@@ -165,7 +165,6 @@ Friend Module gBase
     ''' </summary>
     Friend Sub ReadCustomOptions(ByRef labels As String, ByRef visible As String, ByVal fldNames As String, ByVal tableName As String, ByVal sectionTag As String)
         Try
-            If mData.CurrentConnectionString.Length = 0 Then Exit Sub
             Dim rw As DataRow = LookupRowRead(LKUP_CUSTOMOPTS, tableName, If(sectionTag, ""))
             If rw Is Nothing Then Exit Sub
             Dim vals() As String = rw("Lookup_Values").ToString.Replace(vbCrLf, vbLf).Split(vbLf.ToCharArray)
