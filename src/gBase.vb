@@ -197,8 +197,7 @@ Friend Module gBase
             Dim lengths() As String = PadList(fldLengths, names.Length).ToArray
             Dim required() As String = PadList(fldRequired, names.Length).ToArray
             ' The design's auto-number and duplicate fields come from a new object of the row's table.
-            Dim design As objTbl = Nothing
-            If dRow.Table.TableName.Length > 0 Then design = gBase.CreateTableObject(dRow.Table.TableName)
+            Dim design As objTbl = CreateTableObject(dRow.Table.TableName)
             If design IsNot Nothing Then design.InitializeDesign()
 
             ' Dates go in the stored form first, so the calculations and the database see one form.
