@@ -199,10 +199,8 @@ Friend Class fPage
     Private Function CellText(ByVal v As Object, ByVal fmt As String, ByVal fldType As String) As String
         If v Is Nothing OrElse v Is DBNull.Value Then Return ""
         Dim s As String = v.ToString
-        If (fmt = "d" OrElse fldType.ToUpper = "DATETIME") AndAlso IsDate(s) Then Return CDate(s).ToShortDateString
-        If fmt = "n0" AndAlso IsNumeric(s) Then Return FormatNumber(CDbl(s), 0)
-        If fmt = "n2" AndAlso IsNumeric(s) Then Return FormatNumber(CDbl(s), 2)
-        Return s
+        If fldType.ToUpper = "DATETIME" AndAlso IsDate(s) Then fmt = "d"
+        Return gText.FormatDisplayText(s, fmt)
     End Function
 
     Private Function Item(ByVal arr() As String, ByVal idx As Integer) As String
@@ -232,9 +230,11 @@ Friend Class fPage
                 cFlds.SetFieldValue(calc.Substring(9, calc.Length - 10), names(i))
             End If
             Dim userDefault As String = gPrefs.UserPrefRead(DefaultsSection(), names(i))
-            If userDefault.Length > 0 Then cFlds.SetFieldValue(userDefault, names(i))
-            ' A default in a cbo-refresh field fills its key and address as a choice would.
-            If userDefault.Length > 0 Then cFlds__ComboBoxValueChanged(names(i), userDefault)
+            If userDefault.Length > 0 Then
+                cFlds.SetFieldValue(userDefault, names(i))
+                ' A default in a cbo-refresh field fills its key and address as a choice would.
+                cFlds__ComboBoxValueChanged(names(i), userDefault)
+            End If
         Next
         If _tbl._parentTable.Length > 0 AndAlso _tbl._parentRecordKeyID.Length > 0 Then
             cFlds.SetFieldValue(_tbl._parentRecordKeyID, _tbl._parentKeyFld)

@@ -165,7 +165,6 @@ Friend Module gBase
     ''' </summary>
     Friend Sub ReadCustomOptions(ByRef labels As String, ByRef visible As String, ByVal fldNames As String, ByVal tableName As String, ByVal sectionTag As String)
         Try
-            If mData.CurrentConnectionString.Length = 0 Then Exit Sub
             Dim rw As DataRow = LookupRowRead(LKUP_CUSTOMOPTS, tableName, If(sectionTag, ""))
             If rw Is Nothing Then Exit Sub
             Dim vals() As String = rw("Lookup_Values").ToString.Replace(vbCrLf, vbLf).Split(vbLf.ToCharArray)
@@ -198,8 +197,7 @@ Friend Module gBase
             Dim lengths() As String = PadList(fldLengths, names.Length).ToArray
             Dim required() As String = PadList(fldRequired, names.Length).ToArray
             ' The design's auto-number and duplicate fields come from a new object of the row's table.
-            Dim design As objTbl = Nothing
-            If dRow.Table.TableName.Length > 0 Then design = gBase.CreateTableObject(dRow.Table.TableName)
+            Dim design As objTbl = CreateTableObject(dRow.Table.TableName)
             If design IsNot Nothing Then design.InitializeDesign()
 
             ' Dates go in the stored form first, so the calculations and the database see one form.
