@@ -453,16 +453,10 @@ Friend Module gBase
     Private _loginIsAdmin As Boolean = False
     Private _loginTableRights As String = ""
 
-    ''' <summary>A per-database on/off setting: "Yes" or "1" is on.</summary>
+    ''' <summary>A per-database on/off setting: "Yes" or "1" is on; off when no database is open (ReadSystemSetting gives "").</summary>
     Private Function SettingIsOn(ByVal key As String) As Boolean
-        Try
-            If mData.CurrentDatabase.Length = 0 Then Return False
-            Dim value As String = ReadSystemSetting(key)
-            Return value = "Yes" OrElse value = "1"
-        Catch ex As Exception
-            gLogs.WriteToLog(ex, False, key)
-        End Try
-        Return False
+        Dim value As String = ReadSystemSetting(key)
+        Return value = "Yes" OrElse value = "1"
     End Function
 
     ''' <summary>A user is logged in to the open database.</summary>
