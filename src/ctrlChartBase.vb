@@ -37,8 +37,11 @@ Friend MustInherit Class ctrlChartBase
 
     ''' <summary>Draws the chart on a surface of the given size (Panel1's).</summary>
     Protected MustOverride Sub DrawChart(ByVal g As Graphics, ByVal width As Integer, ByVal height As Integer)
-    ''' <summary>The height the chart needs to show every group.</summary>
-    Protected MustOverride Function NeededHeight() As Integer
+
+    ''' <summary>The height the chart needs to show every group: a row each, and one for the total when percents are shown.</summary>
+    Protected Function NeededHeight() As Integer
+        Return 30 + (_groups.Count + If(_includePercents, 1, 0)) * _rowHeight
+    End Function
 
     Protected Sub LogError(ByVal sourceAction As String, ByVal ex As Exception)
         RaiseEvent _RequestLogError(sourceAction, ex.Message & vbNewLine & ex.ToString)

@@ -68,10 +68,6 @@ Friend Class ctrlChartPie
         MyBase.CloseControl()
     End Sub
 
-    Protected Overrides Function NeededHeight() As Integer
-        Return 30 + (_groups.Count + If(_includePercents, 1, 0)) * _rowHeight
-    End Function
-
     Protected Overrides Sub DrawChart(ByVal g As Graphics, ByVal width As Integer, ByVal height As Integer)
         If _groups.Count = 0 Then
             DrawRowText(g, "No data to chart.", 10, 10, width - 20)
