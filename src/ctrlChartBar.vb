@@ -31,10 +31,6 @@ Friend Class ctrlChartBar
     End Sub
 
     Protected Overrides Sub DrawChart(ByVal g As Graphics, ByVal width As Integer, ByVal height As Integer)
-        If _groups.Count = 0 Then
-            DrawRowText(g, "No data to chart.", 10, 10, width - 20)
-            Exit Sub
-        End If
         Dim labelWidth As Single = 0
         Dim valueWidth As Single = 0
         Dim maxValue As Double = 0

@@ -35,7 +35,7 @@ Friend MustInherit Class ctrlChartBase
         End Get
     End Property
 
-    ''' <summary>Draws the chart on a surface of the given size (Panel1's).</summary>
+    ''' <summary>Draws the chart (it has groups) on a surface of the given size (Panel1's).</summary>
     Protected MustOverride Sub DrawChart(ByVal g As Graphics, ByVal width As Integer, ByVal height As Integer)
 
     ''' <summary>The height the chart needs to show every group: a row each, and one for the total when percents are shown.</summary>
@@ -163,11 +163,20 @@ Friend MustInherit Class ctrlChartBase
 
     Private Sub Panel1_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles Panel1.Paint
         Try
-            e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-            DrawChart(e.Graphics, Panel1.Width, Panel1.Height)
+            DrawPanel(e.Graphics)
         Catch ex As Exception
             LogError("Draw Chart", ex)
         End Try
+    End Sub
+
+    ''' <summary>Panel1's picture, on screen and in bitmaps: the chart, or a note when there is nothing to chart.</summary>
+    Private Sub DrawPanel(ByVal g As Graphics)
+        g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        If _groups.Count = 0 Then
+            DrawRowText(g, "No data to chart.", 10, 10, Panel1.Width - 20)
+        Else
+            DrawChart(g, Panel1.Width, Panel1.Height)
+        End If
     End Sub
 
     ''' <summary>The chart as a bitmap of Panel1's size, with topOffset blank pixels added above it for a title.</summary>
@@ -182,9 +191,8 @@ Friend MustInherit Class ctrlChartBase
             End Using
             Using g As Graphics = Graphics.FromImage(bmp)
                 g.Clear(Color.White)
-                g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 g.TranslateTransform(0, topOffset)
-                DrawChart(g, Panel1.Width, Panel1.Height)
+                DrawPanel(g)
             End Using
         Catch ex As Exception
             LogError("Create Bitmap From Panel", ex)

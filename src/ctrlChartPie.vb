@@ -69,10 +69,6 @@ Friend Class ctrlChartPie
     End Sub
 
     Protected Overrides Sub DrawChart(ByVal g As Graphics, ByVal width As Integer, ByVal height As Integer)
-        If _groups.Count = 0 Then
-            DrawRowText(g, "No data to chart.", 10, 10, width - 20)
-            Exit Sub
-        End If
         Dim legendWidth As Single = If(_includePercents, g.MeasureString(TotalText(), Me.Font).Width, 0)
         Dim pieTotal As Double = 0
         For Each grp As ChartGroup In _groups
