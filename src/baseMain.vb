@@ -63,21 +63,10 @@ Friend Class baseMain
     Friend Sub OpenDBFromList()
         Try
             Dim previous As String = mData.CurrentDatabase
-            Dim opened As Boolean = False
             Using dlg As New dlgOpenDatabase
-                opened = dlg.ShowOpenDatabase()
+                If Not dlg.ShowOpenDatabase() Then Exit Sub
             End Using
-            If opened Then
-                If previous.Length > 0 AndAlso previous <> mData.CurrentDatabase Then
-                    Try
-                        gApp.CloseAllAppObjects(False)
-                    Catch ex As Exception
-                        gLogs.WriteToLog(ex, False, "")
-                    End Try
-                End If
-                _isLoggedIn = gBase.LoginCurrentUser(True)
-            End If
-            _curDatabase = mData.CurrentDatabase
+            DatabaseOpened(previous)
         Catch ex As Exception
             gLogs.WriteToLog(ex, True, "")
         End Try
@@ -151,19 +140,24 @@ Friend Class baseMain
     ''' </summary>
     Friend Sub NewDatabase()
         Try
-            Dim path As String = gDialogs.ShowSaveDialog("New Database", "SQLite Database (*.sdb)|*.sdb", "", "Company" & mData.DatabaseFileExtension)
-            If path.Length = 0 Then Exit Sub
-            If System.IO.Path.GetExtension(path).Length = 0 Then path &= mData.DatabaseFileExtension
             Dim previous As String = mData.CurrentDatabase
             Using dlg As New dlgOpenDatabase
-                If Not dlg.CreateAndOpen(path) Then Exit Sub
+                If Not dlg.AskAndCreate() Then Exit Sub
             End Using
-            If previous.Length > 0 AndAlso previous <> mData.CurrentDatabase Then gApp.CloseAllAppObjects(False)
-            _isLoggedIn = gBase.LoginCurrentUser(True)
-            _curDatabase = mData.CurrentDatabase
+            DatabaseOpened(previous)
         Catch ex As Exception
             gLogs.WriteToLog(ex, True, "")
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' After another database opened: the table objects of the previous one are closed, and
+    ''' _isLoggedIn and _curDatabase follow the new one.
+    ''' </summary>
+    Private Sub DatabaseOpened(ByVal previous As String)
+        If previous.Length > 0 AndAlso previous <> mData.CurrentDatabase Then gApp.CloseAllAppObjects(False)
+        _isLoggedIn = gBase.LoginCurrentUser(True)
+        _curDatabase = mData.CurrentDatabase
     End Sub
 
     ''' <summary>Gives every grid inside the control the preferred background and selection colours.</summary>

@@ -111,11 +111,16 @@ Friend Class dlgOpenDatabase
         If path.Length > 0 Then OpenFile(path)
     End Sub
 
-    Private Sub btnNew_Click(sender As Object, e As EventArgs) Handles btnNew.Click
+    ''' <summary>Asks for the new database's file name (.sdb added when it has no extension) and CreateAndOpen's it.</summary>
+    Friend Function AskAndCreate() As Boolean
         Dim path As String = gDialogs.ShowSaveDialog("New Database", "SQLite Database (*.sdb)|*.sdb", "", "Company" & mData.DatabaseFileExtension)
-        If path.Length = 0 Then Exit Sub
+        If path.Length = 0 Then Return False
         If System.IO.Path.GetExtension(path).Length = 0 Then path &= mData.DatabaseFileExtension
-        CreateAndOpen(path)
+        Return CreateAndOpen(path)
+    End Function
+
+    Private Sub btnNew_Click(sender As Object, e As EventArgs) Handles btnNew.Click
+        AskAndCreate()
     End Sub
 
     ''' <summary>Only SQLite has an engine here: any other type is explained and the choice goes back.</summary>
