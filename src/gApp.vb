@@ -145,8 +145,8 @@ Friend Module gApp
 
     ''' <summary>
     ''' The first-run date kept in the user preferences (section "License", key "FirstRunDate"),
-    ''' recorded as today the first time it is asked for. A date that cannot be read counts as long
-    ''' past, and a date in the future counts as today, so no edit lengthens the trial.
+    ''' recorded as today the first time it is asked for. A date that cannot be read, or one after
+    ''' today, counts as long past, so no edit lengthens the trial.
     ''' </summary>
     Friend Function TrialStartDate() As Date
         Dim s As String = gPrefs.UserPrefRead("License", "FirstRunDate")
@@ -155,8 +155,7 @@ Friend Module gApp
             gPrefs.UserPrefSave("License", "FirstRunDate", s)
         End If
         Dim firstRun As Date
-        If Not Date.TryParseExact(s, "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, firstRun) Then Return Date.MinValue
-        If firstRun > Today Then firstRun = Today
+        If Not Date.TryParseExact(s, "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, firstRun) OrElse firstRun > Today Then Return Date.MinValue
         Return firstRun
     End Function
 

@@ -214,7 +214,8 @@ Friend Module gBase
 
             For i As Integer = 0 To names.GetUpperBound(0)
                 If names(i).Length = 0 OrElse Not dRow.Table.Columns.Contains(names(i)) Then Continue For
-                Dim v As String = dRow(names(i)).ToString
+                ' A number column holds NULL for text it could not take; that text is its column error (objTbl.SetColumnValue).
+                Dim v As String = If(dRow(names(i)) Is DBNull.Value, dRow.GetColumnError(names(i)), dRow(names(i)).ToString)
                 Dim label As String = If(labels(i).Trim.Length > 0, labels(i).Trim, names(i).Replace("_", " "))
                 Dim maxLen As Integer = 0
                 If required(i).Contains("x") AndAlso v.Trim.Length = 0 Then

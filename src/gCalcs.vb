@@ -44,6 +44,8 @@ Friend Module gCalcs
         For i As Integer = 0 To names.GetUpperBound(0)
             Dim calc As String = If(i <= calcs.GetUpperBound(0), calcs(i).Trim, "")
             If calc.Length = 0 OrElse Not dRow.Table.Columns.Contains(names(i)) Then Continue For
+            ' Text a number column could not take (its column error, objTbl.SetColumnValue) is left for ValidateInput to refuse.
+            If dRow.GetColumnError(names(i)).Trim.Length > 0 Then Continue For
             Try
                 Dim fldType As String = If(i <= types.GetUpperBound(0), types(i).ToUpper, "")
                 Dim newVal As Object = EvaluateCalc(dRow, names, types, calc, fldType, isNewRecord, TextOf(dRow(names(i))))

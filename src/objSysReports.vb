@@ -1225,6 +1225,8 @@ Class objSysReports
 					'get subject and File pdfName templates
 					emailSubject = gBase.ReportsEmailSubjectTemplateRead(recordTableName)
 					emailFilename = gBase.ReportsEmailFileNameTemplateRead(recordTableName)
+					' The same templates with @TITLE filled (without a row the [Field] values are left to the loop below).
+					Me.ReportSubjectFilenameTemplates(Nothing, emailSubject, emailFilename, recordTableName, recordKeyID, reportTitle)
 
 					If emailSubject.Length > 0 Or emailFilename.Length > 0 Then
 						For colIdx As Integer = 0 To dtTbl.Columns.Count - 1

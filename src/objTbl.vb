@@ -278,7 +278,10 @@ Friend MustInherit Class objTbl
         Return _connString
     End Function
 
-    ''' <summary>Writes a value into a row column, converted to the column's type ("" = NULL for non-text).</summary>
+    ''' <summary>
+    ''' Writes a value into a row column, converted to the column's type ("" = NULL for non-text).
+    ''' Text a number column cannot take stays as the column's error, for ValidateInput to refuse.
+    ''' </summary>
     Private Sub SetColumnValue(ByVal dRow As DataRow, ByVal fld As String, ByVal value As Object)
         Dim col As DataColumn = dRow.Table.Columns(fld)
         If value Is Nothing OrElse value Is DBNull.Value Then
@@ -294,6 +297,7 @@ Friend MustInherit Class objTbl
             Else
                 dRow(fld) = DBNull.Value
             End If
+            dRow.SetColumnError(fld, If(dRow(fld) Is DBNull.Value, value.ToString, ""))
         End If
     End Sub
 

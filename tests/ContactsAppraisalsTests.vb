@@ -161,6 +161,20 @@ Public Class ContactsAppraisalsTests
         Dim stored As DataRow = page.TableObject.ReadDataRow(keyID)
         Assert.Equal(3, CInt(stored("Number_of_Items")))
         Assert.Equal(15.0, CDbl(stored("Total_Value")))
+        ' Text that is no number is refused with ValidateInput's own message; nothing is written and the totals stay.
+        Dim forkKey As String = items.CurrentKeyID
+        For Each bad As String() In {New String() {"Item_Value", "abc", "Appraised Value must be a number."},
+                                     New String() {"Item_Quantity", "x", "Quantity / Name must be a whole number."}}
+            items.NewRecord()
+            items.cFlds.SetFieldValue("Knife", "Item_Name")
+            items.cFlds.SetFieldValue("1", "Item_Quantity")
+            items.cFlds.SetFieldValue(bad(1), bad(0))
+            Assert.False(items.SaveRecord(False))
+            Assert.Contains(bad(2), IO.File.ReadAllText(gLogs.LogFilePath()))
+        Next
+        Assert.Equal(2, items.TableObject.ReadTableData(False, 0, mData.FILTER_ACTIVE, "").Rows.Count)
+        Assert.Equal(FormatNumber(15, 2), page.cFlds.GetFieldValue("Total_Value"))
+        Assert.True(items.ShowRecord(forkKey))
 
         ' Deleting the second item (quantity 1, value 5.00) updates both, on screen and stored.
         Assert.True(items.DeleteRecord(False))

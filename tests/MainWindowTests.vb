@@ -77,6 +77,10 @@ Public Class MainWindowTests
         gPrefs.UserPrefSave("License", "FirstRunDate", Today.AddDays(-31).ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture))
         frm.RegisterLicenseShowMenu()
         Assert.Equal("TRIAL VERSION" & vbCrLf & "Is Expired", frm.lblLicense.Text)
+        ' A first-run date after today counts as long past, not as today.
+        gPrefs.UserPrefSave("License", "FirstRunDate", "2099-01-01")
+        frm.RegisterLicenseShowMenu()
+        Assert.Equal("TRIAL VERSION" & vbCrLf & "Is Expired", frm.lblLicense.Text)
         frm.Dispose()
     End Sub
 

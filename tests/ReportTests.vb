@@ -63,6 +63,33 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub PreviewEmailFillsTitleInSubjectAndAttachmentName()
+        Dim openLog As String = Path.Combine(_folder, "mail.log")
+        Environment.SetEnvironmentVariable("XDG_OPEN_LOG", openLog)
+        gPrefs.UserPrefSave("Contacts", "EmailSubjectTemplate", "@TITLE for [Contacts_ID]")
+        gPrefs.UserPrefSave("Contacts", "FileTemplate", "@TITLE of [Contacts_ID]")
+        ' The user clicks E-mail in the preview, then closes it.
+        Dim tmr As New Timer With {.Interval = 200}
+        AddHandler tmr.Tick, Sub()
+                                 For Each f As dlgRptPreview In Application.OpenForms.OfType(Of dlgRptPreview).ToList
+                                     tmr.Stop()
+                                     f.Controls.OfType(Of ToolStrip).First.Items("E-mail").PerformClick()
+                                     f.Close()
+                                 Next
+                             End Sub
+        tmr.Start()
+        gBase.NewSysReports().RunReports(Nothing, New ArrayList From {"Contacts List"}, "", "Contacts", True, False, "", False, False)
+        tmr.Dispose()
+        Dim waitUntil As Date = Now.AddSeconds(10)
+        Do Until File.Exists(openLog) OrElse Now > waitUntil
+            Threading.Thread.Sleep(100)
+        Loop
+        Dim mail As String = Uri.UnescapeDataString(File.ReadAllText(openLog))
+        Assert.Contains("subject=Contacts List for Alice Smith&", mail)
+        Assert.Contains(Path.DirectorySeparatorChar & "Contacts List of Alice Smith.pdf", mail)
+    End Sub
+
+    <Fact>
     Public Sub ActiveReportsHonoursSecurityList()
         gData.ExecuteUpdateQuery(mData.CurrentConnectionString, "UPDATE System_Reports SET Security_List = 'alice; bob' WHERE Report_Title = 'Contacts List'")
         Dim keepUser As String = gBase.UserName
