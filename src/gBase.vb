@@ -393,13 +393,6 @@ Friend Module gBase
         Return New objSysReports().CompanyUseDate()
     End Function
 
-    Friend Function ReportsEmailSubjectTemplateRead(ByVal tableName As String) As String
-        Return New objSysReports().EmailSubjectTemplate(tableName)
-    End Function
-
-    Friend Function ReportsEmailFileNameTemplateRead(ByVal tableName As String) As String
-        Return New objSysReports().ReportFilenameTemplate(tableName)
-    End Function
 
     Friend Function ActiveReports(ByRef singleReports As ArrayList, ByRef reports As ArrayList, ByVal tableName As String, Optional ByVal chartReportsOnly As Boolean = False) As Boolean
         Return NewSysReports().ActiveReports(singleReports, reports, tableName, chartReportsOnly)

@@ -1223,9 +1223,7 @@ Class objSysReports
 			If dtTbl Is Nothing = False Then
 				If dtTbl.Rows.Count > 0 Then
 					'get subject and File pdfName templates
-					emailSubject = gBase.ReportsEmailSubjectTemplateRead(recordTableName)
-					emailFilename = gBase.ReportsEmailFileNameTemplateRead(recordTableName)
-					' The same templates with @TITLE filled (without a row the [Field] values are left to the loop below).
+					' With @TITLE filled; without a row the [Field] values are left to the loop below.
 					Me.ReportSubjectFilenameTemplates(Nothing, emailSubject, emailFilename, recordTableName, recordKeyID, reportTitle)
 
 					If emailSubject.Length > 0 Or emailFilename.Length > 0 Then
