@@ -415,7 +415,7 @@ Friend Class ctrlCharts
             Me.Font = New System.Drawing.Font(Font.Name, selectedFontSize, System.Drawing.FontStyle.Regular)
             If _chartType = _chartType_Pie And _ctrlPie IsNot Nothing Then
                 _ctrlPie.Font = Me.Font
-            ElseIf _chartType = _chartType_Bar And _ctrlBar IsNot Nothing Then
+            ElseIf _chartType <> _chartType_Pie And _ctrlBar IsNot Nothing Then
                 _ctrlBar.Font = Me.Font
             End If
             ' On the first LoadChart, setting the combo text can raise this event while _isLoaded
@@ -504,7 +504,7 @@ Friend Class ctrlCharts
                     b = _ctrlPie.CreateBitmapFromPanel(0)
                     panelWidth = _ctrlPie.Panel1.Width
                     panelHeight = _ctrlPie.Panel1.Height
-                ElseIf _chartType = _chartType_Bar And _ctrlBar IsNot Nothing Then
+                ElseIf _chartType <> _chartType_Pie And _ctrlBar IsNot Nothing Then
                     b = _ctrlBar.CreateBitmapFromPanel(0)
                     panelWidth = _ctrlBar.Panel1.Width
                     panelHeight = _ctrlBar.Panel1.Height
@@ -521,14 +521,17 @@ Friend Class ctrlCharts
                         Dim newWidth As Integer = CInt(printMaxWidth * b.HorizontalResolution)
                         Dim newHeight As Integer = CInt(printMaxHeight * b.VerticalResolution)
                         Dim newImg As Drawing.Image = ResizeImage(b, newWidth, newHeight, True)
+                        If newImg IsNot b Then b.Dispose()
                         b = CType(newImg, System.Drawing.Bitmap)
                     End If
 
                     'The physical .bmp file is created in the temp directory before saving it as a byte array
                     Dim fileName As String = CreateTempDirTempFile(".bmp")
                     b.Save(fileName)
+                    b.Dispose()
                     If IO.File.Exists(fileName) Then
                         Dim bytes() As Byte = IO.File.ReadAllBytes(fileName)
+                        IO.File.Delete(fileName)
 
                         Dim dr As DataRow = newTbl.NewRow
                         ' The subtitle is the displayed filter text, or "" when there is none.
@@ -614,7 +617,7 @@ Friend Class ctrlCharts
             End If
             If _chartType = _chartType_Pie And _ctrlPie IsNot Nothing Then
                 bitMap = _ctrlPie.CreateBitmapFromPanel(descenderOffset)
-            ElseIf _chartType = _chartType_Bar And _ctrlBar IsNot Nothing Then
+            ElseIf _chartType <> _chartType_Pie And _ctrlBar IsNot Nothing Then
                 bitMap = _ctrlBar.CreateBitmapFromPanel(descenderOffset)
             End If
             If bitMap IsNot Nothing Then
@@ -624,6 +627,7 @@ Friend Class ctrlCharts
                     Dim myGraphic As System.Drawing.Graphics = Drawing.Graphics.FromImage(bitMap)
                     Dim whiteBrush As New System.Drawing.SolidBrush(Color.White)
                     myGraphic.FillRectangle(whiteBrush, 0, 0, bitMap.Width, descenderOffset + 2)
+                    whiteBrush.Dispose()
                     ' This centres the title. Example: a 504 px bitmap and 200 px of text put it
                     ' at x = 152.
                     titleX = CInt((bitMap.Width - textWidth) / 2)
@@ -631,6 +635,7 @@ Friend Class ctrlCharts
                     myGraphic.DrawString(titleText, newFont, textBrush, titleX, titleY)
 
                     If filterText.Length > 0 Then
+                        newFont.Dispose()
                         newFont = New Font(Me.txtFilter.Font.Name, Me.txtFilter.Font.Size, Me.txtFilter.Font.Style)
                         textWidth = MeasureTextLength(filterText, newFont)
                         Dim newText As String = ""
@@ -641,7 +646,7 @@ Friend Class ctrlCharts
                             Dim splitPos As Integer = CInt(filterText.Length / 2)
                             textWidth = CInt(textWidth / 2)
                             newText = filterText.Substring(splitPos)
-                            filterText = filterText.Replace(newText, "")
+                            filterText = filterText.Substring(0, splitPos)
                             If newText.StartsWith(" ") Then
                                 newText = newText.Trim
                             ElseIf filterText.EndsWith(" ") Then
@@ -660,6 +665,7 @@ Friend Class ctrlCharts
                                 Next
                             End If
                         End If
+                        textBrush.Dispose()
                         textBrush = New System.Drawing.SolidBrush(Me.txtFilter.ForeColor)
                         titleX = CInt((bitMap.Width - textWidth) / 2)
                         titleY = titleY + Me.lblTitle.Height + 2
@@ -676,6 +682,9 @@ Friend Class ctrlCharts
             End If
         Catch ex As Exception
             RaiseEvent _RequestLogError("CreateChartBitmapWithTitle", ex.Message & vbNewLine & ex.ToString)
+        Finally
+            newFont.Dispose()
+            textBrush.Dispose()
         End Try
         Return bitMap
     End Function
@@ -806,7 +815,7 @@ Friend Class ctrlCharts
                             For Each selectedValue As String In selValues
                                 ' Single quotes are doubled to escape them inside the RowFilter
                                 ' string literal.
-                                newFilter = newFilter & _displayTextField & " = '" & selectedValue.Replace("'", "''") & "' OR "
+                                newFilter = newFilter & If(selectedValue.Length = 0, "ISNULL(" & _displayTextField & ", '')", _displayTextField) & " = '" & selectedValue.Replace("'", "''") & "' OR "
                                 displayFilterText = displayFilterText & selectedValue & " OR "
                             Next
                             newFilter = newFilter.Trim

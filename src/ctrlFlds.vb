@@ -208,7 +208,7 @@ Partial Class ctrlFlds
                     End If
                     If zoomIn Then
                         zoom += 10
-                    Else
+                    ElseIf zoom > 10 Then
                         zoom -= 10
                     End If
                     ctrl.Tag = zoom.ToString '.Tag is being used to store the updated zoom amount
@@ -319,8 +319,7 @@ Partial Class ctrlFlds
         Dim ctrl As Control = Me.FindMyControl(_ctrlClicked)
         If ctrl IsNot Nothing Then
             If TypeOf ctrl Is ComboBox Then
-                ' This event is raised with an empty field name.
-                RaiseEvent _RequestRefreshList("")
+                RaiseEvent _RequestRefreshList(_ctrlClicked)
             End If
         End If
     End Sub

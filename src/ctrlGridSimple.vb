@@ -19,13 +19,14 @@ Partial Class ctrlGridSimple
 
     ''' <summary>
     ''' Builds the grid if needed, then asks the host to load data through _ReloadGrid. Any
-    ''' exception here is swallowed without being logged.
+    ''' exception here is logged without a message.
     ''' </summary>
     Friend Sub InitializeSimpleGrid()
         Try
             SetupDataGrid()
             RaiseEvent _ReloadGrid()
         Catch ex As Exception
+            gLogs.WriteToLog(ex, False, "")
         End Try
     End Sub
 
@@ -37,6 +38,7 @@ Partial Class ctrlGridSimple
         ' SetupDataGrid only creates a grid when DataGridView1 is Nothing.
         If DataGridView1 IsNot Nothing Then
             Me.Controls.Remove(DataGridView1)
+            DataGridView1.Dispose()
             DataGridView1 = Nothing
         End If
     End Sub

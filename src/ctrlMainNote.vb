@@ -108,7 +108,7 @@ Friend Class ctrlMainNote
         lblHelp.Text = "Click To Copy Text to Notepad to Print"
     End Sub
 
-    Private Sub btnPrint_MouseLeave(sender As Object, e As System.EventArgs) Handles btnPrint.MouseLeave, lblHelp.MouseEnter, btnPrint.MouseLeave
+    Private Sub btnPrint_MouseLeave(sender As Object, e As System.EventArgs) Handles btnPrint.MouseLeave, lblHelp.MouseEnter, btnFont.MouseLeave
         lblHelp.Text = "My Notes"
     End Sub
 End Class

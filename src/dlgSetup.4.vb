@@ -148,12 +148,12 @@ Partial Friend Class dlgSetup
             If tblName = "General" Then
                 value = "0"
                 If chkSecurityEnable.Checked = True Then value = "1"
-                gBase.SaveSystemSetting("NetBIOS", value, False, "", False)
+                bRes = gBase.SaveSystemSetting("NetBIOS", value, False, "", False)
                 value = "0"
                 If chkSecurityWinLogin.Checked = True Then value = "1"
-                gBase.SaveSystemSetting("WinBIOS", value, False, "", False)
+                bRes = gBase.SaveSystemSetting("WinBIOS", value, False, "", False) And bRes
 
-                _generalChanged = False
+                If bRes Then _generalChanged = False
 
             Else
                 bRes = SaveListValues(tblName)

@@ -192,7 +192,7 @@ Partial Friend Class dlgSetup
             ' A combined label such as "Start / Note" is split so this index keeps "Start" and the
             ' next index gets "Note", but only when the next slot is empty or still holds the same
             ' combined text.
-            If lblArray(idx).Contains(" / ") And (lblArray(idx + 1).Length = 0 Or lblArray(idx) = lblArray(idx + 1)) Then
+            If idx < lblArray.GetUpperBound(0) AndAlso lblArray(idx).Contains(" / ") AndAlso (lblArray(idx + 1).Length = 0 Or lblArray(idx) = lblArray(idx + 1)) Then
                 'coming back from DateBoxChange or passed multiple labels (from form control changes in adjacent index fields)
                 'these are generated when a datebox is changed back to isDate=False and a second label is required for it's text control
                 If idx < lblArray.GetUpperBound(0) Then
@@ -205,7 +205,7 @@ Partial Friend Class dlgSetup
             ' An empty label borrows the second half of the previous index's combined label, and
             ' the previous index is cut back to its first half.
             If lblArray(idx).Length = 0 Then ' use length=0 to fill in nextIndex label
-                If lblArray(idx - 1).Length > 0 Then
+                If idx > 0 AndAlso lblArray(idx - 1).Length > 0 Then
                     If lblArray(idx - 1).Contains(" / ") Then
                         'very first time a checkbox field has been changed s.b. datebox with date/text choice
                         Dim labels As String = lblArray(idx - 1)
@@ -281,19 +281,18 @@ Partial Friend Class dlgSetup
         Dim idx As Integer = 0
         Try
             ' General settings are written first, then each list table in _listTables order.
-            SaveSettings("General")
+            If Not SaveSettings("General") Then Return False
             'each table here has all settings (bldr background, #display lines, label[n], value[n], and visible)
             For idx = 0 To _listTables.Count - 1
-                ' Saving stops at the first table whose save reports failure, and the tables after
-                ' it are not written.
+                ' Saving stops at the first save (general or table) that reports failure, the
+                ' tables after it are not written, and False is returned.
                 If Not SaveSettings(_listTables(idx)) Then
-                    Exit For
+                    Return False
                 End If
             Next
             blnResult = True
 
         Catch ex As Exception
-            ' A false result comes only from an exception during the saves.
             blnResult = False
         End Try
         Return blnResult

@@ -265,13 +265,17 @@ Friend Class fMain
 
     Private Sub btnPrefs_MouseEnter(sender As Object, e As System.EventArgs) Handles btnPrefs.MouseEnter, btnUtilities.MouseEnter, btnGuides.MouseEnter, btnSetupWizard.MouseEnter
         Dim lbl As Label = CType(sender, Label)
+        Dim oldFont As Font = lbl.Font
         ' Hovering bolds the label and leaving restores italic; size 9 matches the designer.
         lbl.Font = New Font(lbl.Font.Name, 9, FontStyle.Bold Or FontStyle.Italic)
+        oldFont.Dispose()
     End Sub
 
     Private Sub btnPrefs_MouseLeave(sender As Object, e As System.EventArgs) Handles btnPrefs.MouseLeave, btnUtilities.MouseLeave, btnGuides.MouseLeave, btnSetupWizard.MouseLeave
         Dim lbl As Label = CType(sender, Label)
+        Dim oldFont As Font = lbl.Font
         lbl.Font = New Font(lbl.Font.Name, 9, FontStyle.Italic)
+        oldFont.Dispose()
     End Sub
 
     Private Sub btnUtilities_Click(sender As Object, e As System.EventArgs) Handles btnUtilities.Click

@@ -78,6 +78,10 @@ Public Class ChartTests
             Assert.Equal(panel.Height + chart.lblTitle.Height * 2, img.Height)
         End Using
         chart.ParentForm.Dispose()
+        ' The line chart is drawn by the bar control.
+        chart = LoadChart("COUNT", "Line Chart", False)
+        Assert.True(chart.SaveChartAsBitmap(file & "2"))
+        chart.ParentForm.Dispose()
     End Sub
 
     <Fact>
@@ -95,19 +99,21 @@ Public Class ChartTests
         Dim path As String = IO.Path.Combine(TestDb.NewDataFolder(), "Charts.sdb")
         Assert.True(mData.CreateNewDatabase(path))
         mData.SetCurrentDatabase(path)
-        Dim chart As ctrlCharts = LoadChart("COUNT", "Pie Chart", False)
-        Dim printed As DataTable = Nothing, report As String = ""
-        AddHandler chart._RequestPrintData, Sub(ByRef tbl As DataTable, title As String, reportName As String)
-                                                printed = tbl
-                                                report = reportName
-                                            End Sub
-        chart.miPrintChart.DropDownItems.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Chart Report").PerformClick()
-        Assert.Equal("Chart Report", report)
-        Assert.Equal("Amounts", printed.Rows.Cast(Of DataRow).Single()("ChartTitle"))
-        Using img As Image = Image.FromStream(New IO.MemoryStream(CType(printed.Rows(0)("ChartImage"), Byte())))
-            Assert.True(img.Width > 0)
-        End Using
-        chart.ParentForm.Dispose()
+        For Each chartType As String In {"Pie Chart", "Line Chart"}
+            Dim chart As ctrlCharts = LoadChart("COUNT", chartType, False)
+            Dim printed As DataTable = Nothing, report As String = ""
+            AddHandler chart._RequestPrintData, Sub(ByRef tbl As DataTable, title As String, reportName As String)
+                                                    printed = tbl
+                                                    report = reportName
+                                                End Sub
+            chart.miPrintChart.DropDownItems.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Chart Report").PerformClick()
+            Assert.Equal("Chart Report", report)
+            Assert.Equal("Amounts", printed.Rows.Cast(Of DataRow).Single()("ChartTitle"))
+            Using img As Image = Image.FromStream(New IO.MemoryStream(CType(printed.Rows(0)("ChartImage"), Byte())))
+                Assert.True(img.Width > 0)
+            End Using
+            chart.ParentForm.Dispose()
+        Next
         gApp.CloseAllAppObjects()
         mData.SetCurrentDatabase("")
     End Sub

@@ -125,6 +125,12 @@ Public Class RecordPageTests
         page.NewRecord()
         Assert.Equal("Jane", page.cFlds.GetFieldValue("Appraised_By"))
         Assert.Equal("", page.cFlds.GetFieldValue("Comments"))
+        ' Refresh List on a combo names the list to reload.
+        Dim refreshed As String = Nothing
+        AddHandler page.cFlds._RequestRefreshList, Sub(fieldName As String) refreshed = fieldName
+        GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(page.cFlds.FindMyControl("Appraisal_Status"), New Object() {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
+        page.cFlds.miRefreshList.PerformClick()
+        Assert.Equal("Appraisal_Status", refreshed)
     End Sub
 
 End Class

@@ -122,6 +122,32 @@ Public Class SetupWizardTests
     End Sub
 
     <Fact>
+    Public Sub OkKeepsTheWizardOpenWhileASaveFails()
+        Dim cs As String = mData.SQLiteConnectionString(NewDatabase())
+        ' Each list that fails to save says so in a message box, which is answered.
+        Dim answer As New Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) TypeOf x IsNot dlgSetup).ToList
+                                        f.Close()
+                                    Next
+                                End Sub
+        answer.Start()
+        Try
+            RunWizard(Sub(dlg)
+                          For Each tbl As String In {gBase._tblSysSettings, gBase._tblSysLkups}
+                              gData.ExecuteUpdateQuery(cs, "ALTER TABLE " & tbl & " RENAME TO Hidden")
+                              dlg.btnOK.PerformClick()
+                              Assert.Equal(DialogResult.None, dlg.DialogResult)
+                              gData.ExecuteUpdateQuery(cs, "ALTER TABLE Hidden RENAME TO " & tbl)
+                          Next
+                          dlg.btnOK.PerformClick()
+                      End Sub)
+        Finally
+            answer.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LabelSavedInTheFormEditorShowsOnTheContactsPageUntilCleared()
         NewDatabase()
         Dim previewLabel As String = ""
