@@ -301,9 +301,9 @@ Class objAppraisal
 
             Dim itemCount As String = _cFlds.GetFieldValue("Number_of_Items")
             Dim totalValue As String = _cFlds.GetFieldValue("Total_Value")
-            ' The form and the table are written only when the displayed count or total differs
-            ' from the item sums. This avoids an update when nothing changed.
-            If CInt(itemCount) <> CInt(tbl.Rows(0)("itemCount")) Or CDbl(totalValue) <> CDbl(tbl.Rows(0)("totalValue")) Then
+            ' The form and the table are written only when the displayed count or total is blank
+            ' or differs from the item sums. This avoids an update when nothing changed.
+            If itemCount.Length = 0 OrElse totalValue.Length = 0 OrElse (CInt(itemCount) <> CInt(tbl.Rows(0)("itemCount")) Or CDbl(totalValue) <> CDbl(tbl.Rows(0)("totalValue"))) Then
                 itemCount = tbl.Rows(0)("itemCount").ToString
                 totalValue = tbl.Rows(0)("totalValue").ToString
 
@@ -414,8 +414,8 @@ Class objAppraisal
                     ' An empty result from the editor leaves the field unchanged.
                     If newParentKeyValue.Length > 0 Then
                         _cFlds.SetFieldValue(newParentKeyValue, fieldName, "")
-                        If bBlankField And fieldValue.Length > 0 Then
-                            parentKeyValue = gBase.ReadKeyByNavigatorValue(parentTblName, fieldName, fieldValue, False)
+                        If bBlankField Then
+                            parentKeyValue = gBase.ReadKeyByNavigatorValue(parentTblName, "Contacts_ID", newParentKeyValue, False)
                             _cFlds.SetFieldValue(parentKeyValue, parentKeyFld, "")
                         End If
                     End If
@@ -452,6 +452,7 @@ Class objAppraisal
             End Select
 
         Catch ex As Exception
+            gLogs.WriteToLog(ex, True, "")
             bSuccess = False
         End Try
         Return bSuccess

@@ -68,7 +68,7 @@ Class objAppraisalItems
     'NOTE: do NOT use keyID field here
     Private _dupCheckFldEx As String = _tableNameEx & "_ID"
     Private _colorFldEx As String = "IsActive"
-    Private _colorFieldsEx As String = "IsActive|Item_Type|Unit_of_Measure|Item_Condition"
+    Private _colorFieldsEx As String = "IsActive|Item_Type|Item_Unit|Item_Condition"
     ' The name of the field containing auto-incrementing number values or "" 
     ' NOTE: must be a text field
     Private _autoNumFieldEx As String = "Item_No"
@@ -79,7 +79,7 @@ Class objAppraisalItems
     Private _condFmtValueFieldEX As String = ""
     Private _defSortEx As String = _tableNameEx & "_ID ASC"
     Private _formTitleEx As String = "Appraisal Items"
-    Private _filterFieldsEx As String = "IsActive|Item_Type|Item_Qty|Unit_of_Measure|Item_Condition|Item_Value"
+    Private _filterFieldsEx As String = "IsActive|Item_Type|Item_Quantity|Item_Unit|Item_Condition|Item_Value"
     Private _typeAheadFieldsEx As String = ""
     ' blank in this table.  default = FilesDocs
     Private _storageFolderSettingEx As String = ""
@@ -354,9 +354,9 @@ Class objAppraisalItems
                         Case ""
                     End Select
             End Select
-        Catch
-            ' ret is never set True, so every path returns False. Errors here are swallowed
-            ' without a log entry.
+        Catch ex As Exception
+            ' ret is never set True, so every path returns False. Errors here are logged.
+            gLogs.WriteToLog(ex, True, "")
             ret = False
         End Try
 

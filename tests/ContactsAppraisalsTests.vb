@@ -113,26 +113,41 @@ Public Class ContactsAppraisalsTests
     Public Sub AddEditButtonPutsTheNewContactIntoTheField()
         Dim page As fPage = gBase.OpenTablePageByName(gApp._tblAppraisals, "", False, "")
         ' The button opens a blank contact as a dialog; it is filled and saved as the user would.
+        ' An existing contact opened for editing is noted and the dialog cancelled.
+        Dim newContact() As String = {"Kim", "Insurer"}, shown As String = ""
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  Dim dlg As fPage = Application.OpenForms.OfType(Of fPage).FirstOrDefault(Function(f) f.Modal)
                                  If dlg Is Nothing Then Exit Sub
                                  tmr.Stop()
-                                 dlg.cFlds.SetFieldValue("Kim", "First_Name")
+                                 shown = dlg.cFlds.GetFieldValue("Contacts_ID")
+                                 If shown.Length > 0 Then dlg.DialogResult = DialogResult.Cancel : Exit Sub
+                                 dlg.cFlds.SetFieldValue(newContact(0), "First_Name")
                                  dlg.cFlds.SetFieldValue("Ward", "Last_Name")
                                  dlg.cFlds.SetFieldValue("Ward Co", "Company_Name")
-                                 dlg.cFlds.SetFieldValue("Insurer", "Contact_Type")
+                                 dlg.cFlds.SetFieldValue(newContact(1), "Contact_Type")
                                  dlg.cFlds.SetFieldValue("Hull", "City")
                                  dlg.DialogResult = If(dlg.SaveRecord(False), DialogResult.OK, DialogResult.Cancel)
                              End Sub
         tmr.Start()
         DirectCast(page.cFlds.FindMyControl("btnAddInsurerID"), Button).PerformClick()
-        tmr.Dispose()
         Assert.Equal("Kim Ward - Ward Co", page.cFlds.GetFieldValue("InsurerID"))
         Assert.Equal(KeyOf("Kim Ward - Ward Co"), page.cFlds.GetFieldValue("InsurerKeyID"))
         Assert.Contains("Hull", page.cFlds.GetFieldValue("Insurer_Address"))
         Assert.Contains("Kim Ward - Ward Co", ListOf(page, "InsurerID").Cast(Of String))
         Assert.Equal("", page.cFlds.GetFieldValue("Contacts_KeyID"))
+
+        ' The page's add action (400) on the empty customer field stores the new contact's key itself.
+        newContact = {"Lou", "Customer"}
+        tmr.Start()
+        page.TableObject.RunToolsOption("Contacts_ID", "", "", CtrlActions.ADD_LOOKUP_VALUE)
+        Assert.Equal("Lou Ward - Ward Co", page.cFlds.GetFieldValue("Contacts_ID"))
+        Assert.Equal(KeyOf("Lou Ward - Ward Co"), page.cFlds.GetFieldValue("Contacts_KeyID"))
+        ' With both set, editing the insurer opens the insurer.
+        tmr.Start()
+        DirectCast(page.cFlds.FindMyControl("btnAddInsurerID"), Button).PerformClick()
+        tmr.Dispose()
+        Assert.Equal("Kim Ward - Ward Co", shown)
     End Sub
 
     <Fact>
@@ -146,6 +161,10 @@ Public Class ContactsAppraisalsTests
         Assert.True(page.SaveRecord(False))
         Dim keyID As String = page.CurrentKeyID
         Assert.Equal("100000", page.cFlds.GetFieldValue("Reference_No"))
+        ' A count and total left blank (a record written elsewhere) are filled by the items.
+        gData.ExecuteUpdateQuery(mData.CurrentConnectionString, "UPDATE Appraisals SET Number_of_Items = NULL, Total_Value = NULL")
+        Assert.True(page.ShowRecord(keyID))
+        Assert.Equal("", page.cFlds.GetFieldValue("Number_of_Items"))
 
         Dim items As fPage = page.OpenChildPage(gApp._tblAppraisalItems)
         For Each it As String() In {New String() {"Spoon", "2", "10.00"}, New String() {"Fork", "1", "5.00"}}
