@@ -1,8 +1,8 @@
 ''' <summary>
 ''' Batch print options: the output folder, the file name (fixed, or a [Field] template), today's
-''' date appended or prepended, the duplicate-check query (one PDF per row), a folder of PDFs to
-''' combine each new PDF with, and the history file of rows already printed. The choices are kept
-''' per report in the user preferences.
+''' date appended or prepended, the duplicate-check query (one PDF per row), a folder of earlier
+''' PDFs (each new PDF is combined with the one of its name), and the history file of rows
+''' already printed. The choices are kept per report in the user preferences.
 ''' </summary>
 Friend Class dlgReportBatch
     Inherits baseDlg
@@ -50,7 +50,7 @@ Friend Class dlgReportBatch
             flow.Controls.Add(chkPrependDate)
             flow.Controls.Add(New Label With {.Text = "One report per row of this query (its columns filter the report):", .AutoSize = True})
             flow.Controls.Add(txtQuery)
-            flow.Controls.Add(New Label With {.Text = "Combine each report with the PDFs in this folder (optional):", .AutoSize = True})
+            flow.Controls.Add(New Label With {.Text = "Combine each report with its PDF of the same name in this folder (optional):", .AutoSize = True})
             flow.Controls.Add(Me.WithBrowse(txtDupFolder, True))
             flow.Controls.Add(New Label With {.Text = "History file; rows listed there are skipped (optional):", .AutoSize = True})
             flow.Controls.Add(Me.WithBrowse(txtHistory, False))

@@ -371,7 +371,7 @@ Class objSysReports
 										End If
 										userList = Nothing
 									ElseIf buttonText.ToLower = "delete" Then
-										curList.RemoveAt(0)
+										curList.RemoveAt(selIdx)
 										_cFlds.FillComboListBox(curList, fieldName, True, False)
 									End If
 									curList = Nothing
@@ -416,6 +416,7 @@ Class objSysReports
 			End Select
 
 		Catch ex As Exception
+			gLogs.WriteToLog(ex)
 			retVal = False
 		End Try
 		Return retVal
@@ -1896,14 +1897,13 @@ Class objSysReports
 
 												'If report already exists, then add to list and pass to combiner
 												If dupCheckEnabled Then
-													' The new PDF goes first, followed by every PDF
-													' found in the duplicate folder in sorted path
-													' order, and all of them are combined into
-													' outputFldr.
+													' The new PDF goes first, followed by any PDF of
+													' the same file name in the duplicate folder, and
+													' they are combined into outputFldr.
 													Dim aryList As New ArrayList
 													aryList.Add(exportFileName)
 													For fIdx = 0 To aryExisting.GetUpperBound(0)
-														aryList.Add(aryExisting(fIdx))
+														If String.Compare(Path.GetFileName(aryExisting(fIdx)), Path.GetFileName(outputFldr), True) = 0 Then aryList.Add(aryExisting(fIdx))
 													Next
 
 													If gPDFUtils.CombineFiles(aryList, outputFldr) Then

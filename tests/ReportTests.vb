@@ -49,6 +49,14 @@ Public Class ReportTests
         Return tmr
     End Function
 
+    Private Sub WritePdf(ByVal word As String, ByVal pdfFile As String)
+        Dim tbl As New DataTable
+        tbl.Columns.Add("Word")
+        tbl.Rows.Add(word)
+        Dim rpt As New DataReports.SectionReport With {.DataSource = tbl}
+        rpt.ExportPdf(pdfFile)
+    End Sub
+
     <Fact>
     Public Sub ContactsListExportedToPdfHoldsTheRowsValues()
         Dim outDir As String = Path.Combine(_folder, "out")
@@ -170,6 +178,19 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub SecurityListDeleteRemovesTheChosenUser()
+        gBase.SaveSystemSetting("NetBIOS", "Yes")
+        Dim page As fPage = gBase.OpenTablePageByName("System_Reports", "", False, "")
+        Dim rpts As objSysReports = page.TableObject
+        Assert.True(page.ShowRecord(ReportRow(rpts, "Contacts List")("KeyID").ToString))
+        page.cFlds.SetFieldValue("alice; bob; carol", "Security_List")
+        DirectCast(page.cFlds.FindMyControl("Security_List"), ListBox).SelectedIndex = 1
+        DirectCast(page.cFlds.FindMyControl("btnCustomSecurity_List_c1"), Button).PerformClick()
+        Assert.Equal("alice; carol", page.cFlds.GetFieldValue("Security_List"))
+        page.Close()
+    End Sub
+
+    <Fact>
     Public Sub RestoreDefaultReportsBringsBackADeletedDefaultAndKeepsOwnReports()
         Dim conn As String = mData.CurrentConnectionString
         gData.ExecuteUpdateQuery(conn, "UPDATE System_Reports SET IsDeleted = 'Yes', Report_Description = 'changed' WHERE Report_Title = 'Contacts List'")
@@ -191,6 +212,11 @@ Public Class ReportTests
         gPrefs.UserPrefSave("BatchPrint_" & reportKey, "FileName", "[Contacts_ID]")
         gPrefs.UserPrefSave("BatchPrint_" & reportKey, "DupCheckQuery", "SELECT [Contacts].KeyID, [Contacts].Contacts_ID FROM [Contacts] WHERE [Contacts].Country = 'France'")
         gPrefs.UserPrefSave("BatchPrint_" & reportKey, "HistoryFile", history)
+        ' Of the earlier PDFs in the duplicate folder only the one of the same name is combined.
+        Dim dupDir As String = Directory.CreateDirectory(Path.Combine(_folder, "dup")).FullName
+        WritePdf("Alice Smith", Path.Combine(dupDir, "Alice Smith.pdf"))
+        WritePdf("Earlier Bob", Path.Combine(dupDir, "Bob Jones.pdf"))
+        gPrefs.UserPrefSave("BatchPrint_" & reportKey, "DupFolder", dupDir)
         For run As Integer = 1 To 2
             Using AutoAnswer()
                 rpts.BatchPrintReport(reportKey, False)
@@ -201,6 +227,7 @@ Public Class ReportTests
         Dim text As String = PdfText(Path.Combine(outDir, "Bob Jones.pdf"))
         Assert.Contains("Bob Jones", text)
         Assert.DoesNotContain("Alice Smith", text)
+        Assert.Contains("Earlier Bob", text)
         Assert.Equal(1, File.ReadAllLines(history).Count(Function(l) l.StartsWith("***DUPLICATE: ")))
     End Sub
 
@@ -208,12 +235,8 @@ Public Class ReportTests
     Public Sub CombineFilesMergesTwoPdfsIntoOne()
         Dim parts As New ArrayList
         For Each word As String In {"First", "Second"}
-            Dim tbl As New DataTable
-            tbl.Columns.Add("Word")
-            tbl.Rows.Add(word)
-            Dim rpt As New DataReports.SectionReport With {.DataSource = tbl}
             parts.Add(Path.Combine(_folder, word & ".pdf"))
-            rpt.ExportPdf(parts(parts.Count - 1))
+            WritePdf(word, parts(parts.Count - 1))
         Next
         Dim combined As String = Path.Combine(_folder, "combined.pdf")
         Assert.True(gPDFUtils.CombineFiles(parts, combined))
