@@ -38,7 +38,7 @@ Friend Module mData
         Return "Data Source=" & path & ";Version=3;"
     End Function
 
-    ''' <summary>Makes the file the current database (no checks; see the database issue for opening).</summary>
+    ''' <summary>Makes the file the current database, with no checks (OpenDatabase checks the file first).</summary>
     Friend Sub SetCurrentDatabase(ByVal path As String)
         _currentDatabase = If(path, "")
     End Sub

@@ -21,7 +21,7 @@ Public Class FieldRuleTests
                                                  ") VALUES (@" & String.Join(", @", names) & ")", False, False, prms))
     End Sub
 
-    ''' <summary>A new appraisal row filled with the issue's example.</summary>
+    ''' <summary>A new appraisal row: customer Ann Lee, a gold ring appraised on 5 March 2026.</summary>
     Private Shared Function NewAppraisal(ByVal tbl As objTbl) As DataRow
         Dim row As DataRow = tbl._newTbl.NewRow
         row("KeyID") = mData.CreateUniqueID()
@@ -47,7 +47,7 @@ Public Class FieldRuleTests
     End Function
 
     <Fact>
-    Public Sub AppraisalExampleFromIssue()
+    Public Sub NewAppraisalGetsItsReferenceDatePartsCustomerAndTitles()
         NewDb()
         Dim app As objTbl = Design(New objAppraisal)
         Dim row As DataRow = NewAppraisal(app)
