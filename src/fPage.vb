@@ -332,7 +332,7 @@ Friend Class fPage
         End If
     End Sub
 
-    ''' <summary>The add/edit button of a cbo-refresh field: edit (400), refill the list (300), hand back the value.</summary>
+    ''' <summary>The add/edit button of a cbo-refresh field: edit (ADD_LOOKUP_VALUE), refill the list (COMBO_REFRESH), hand back the value.</summary>
     Private Sub cFlds__RequestRefreshAddEditItem(ByRef navigatorValue As String, fieldName As String) Handles cFlds._RequestRefreshAddEditItem
         _tbl.RunToolsOption(fieldName, "", navigatorValue, CtrlActions.ADD_LOOKUP_VALUE, CurrentKeyID)
         navigatorValue = cFlds.GetFieldValue(fieldName)
@@ -340,11 +340,11 @@ Friend Class fPage
     End Sub
 
     Private Sub cFlds__ButtonClickCustom(fieldName As String, buttonText As String) Handles cFlds._ButtonClickCustom
-        _tbl.RunToolsOption(fieldName, buttonText, cFlds.GetFieldValue(fieldName), 600, CurrentKeyID)
+        _tbl.RunToolsOption(fieldName, buttonText, cFlds.GetFieldValue(fieldName), CtrlActions.AUTONUM, CurrentKeyID)
     End Sub
 
     Private Sub cFlds__ButtonClickBrowse(fieldName As String) Handles cFlds._ButtonClickBrowse
-        _tbl.RunToolsOption(fieldName, "...", cFlds.GetFieldValue(fieldName), 600, CurrentKeyID)
+        _tbl.RunToolsOption(fieldName, "...", cFlds.GetFieldValue(fieldName), CtrlActions.AUTONUM, CurrentKeyID)
     End Sub
 
     Private Sub cFlds__ButtonClickColor(fieldName As String, fieldValue As String) Handles cFlds._ButtonClickColor
@@ -352,7 +352,7 @@ Friend Class fPage
     End Sub
 
     Private Sub cFlds__CheckBoxValueChanged(fieldName As String, isChecked As Boolean) Handles cFlds._CheckBoxValueChanged
-        _tbl.RunToolsOption(fieldName, "", If(isChecked, "Yes", "No"), 910, CurrentKeyID)
+        _tbl.RunToolsOption(fieldName, "", If(isChecked, "Yes", "No"), CtrlActions.OPEN_FILE_LOCATION, CurrentKeyID)
     End Sub
 
     Private Sub cFlds__RequestRefreshList(fieldName As String) Handles cFlds._RequestRefreshList

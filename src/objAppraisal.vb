@@ -244,10 +244,10 @@ Class objAppraisal
                     bCanSpecifyFilter = True
                     bShowBlankOption = True
 
-                    ' For each visible refreshable combo, action 300 fills that combo straight
+                    ' For each visible refreshable combo, COMBO_REFRESH fills that combo straight
                     ' away. Its field name is then collected for FillListBoxes.
                     If fControls(i) = "cbo-refresh" Or fControls(i) = "cbo-refresh-" Then
-                        RunToolsOption(tmpFilter, "", "", 300, "")
+                        RunToolsOption(tmpFilter, "", "", CtrlActions.COMBO_REFRESH, "")
                     Else
                         tmpFilter = ""
                     End If
@@ -342,11 +342,11 @@ Class objAppraisal
 
             Select Case ctrlAction
 
-                Case 100
+                Case CtrlActions.PARENT_USER
 
-                ' Action 200 resolves the chosen customer or insurer ID to its contact key and
+                ' PARENT_CHECK resolves the chosen customer or insurer ID to its contact key and
                 ' copies that contact's Full_Address into the matching address field.
-                Case 200
+                Case CtrlActions.PARENT_CHECK
                     Dim parentTblName As String = ""
                     Dim parentKeyFld As String = ""
                     Dim parentKeyValue As String = ""
@@ -376,9 +376,9 @@ Class objAppraisal
                         End If
                     End If
 
-                ' Action 300 rebuilds the pick list. Customers and insurers both come from active
+                ' COMBO_REFRESH rebuilds the pick list. Customers and insurers both come from active
                 ' contacts, filtered on Contact_Type containing "Customer" or "Insurer".
-                Case 300
+                Case CtrlActions.COMBO_REFRESH
                     Dim activeFilter As String = mData.FILTER_ACTIVE
                     Dim filterList As ArrayList = Nothing
                     Select Case fieldName
@@ -394,7 +394,7 @@ Class objAppraisal
                     _cFlds.FillComboListBox(filterList, fieldName, True, True)
                     filterList.Clear()
 
-                Case 400
+                Case CtrlActions.ADD_LOOKUP_VALUE
                     Dim parentTblName As String = ""
                     Dim parentKeyFld As String = ""
                     ' An empty field opens the contact editor for a new record. Otherwise the
@@ -420,25 +420,25 @@ Class objAppraisal
                         End If
                     End If
 
-                Case 500
+                Case CtrlActions.AUTONUM_RESEED
 
 
-                Case 600
+                Case CtrlActions.AUTONUM
 
 
-                Case 700
+                Case CtrlActions.GET_COPY_SOURCE
 
 
-                Case 800
+                Case CtrlActions.POPUP_COLOR_CHOOSER
                     gBase.ShowColorDialog(_cFlds, fieldName, fieldValue)
 
-                Case 900
+                Case CtrlActions.POPUP_TEXT_EDITOR
 
 
-                Case 915
+                Case CtrlActions.OPEN_MEDIA_FILE
 
 
-                Case 910
+                Case CtrlActions.OPEN_FILE_LOCATION
 
                 Case Else
                     Select Case fieldName

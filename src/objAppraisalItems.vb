@@ -228,9 +228,9 @@ Class objAppraisalItems
                     ' Only these two exact control codes trigger a list refresh. Appraisals_ID
                     ' uses "cbo-refresh-", so renaming that code leaves its list empty.
                     If (cntrls(i) = "cbo-refresh" Or cntrls(i) = "cbo-refresh-") Then
-                        ' Action 300 is passed with no value, so the refresh runs with an empty
+                        ' COMBO_REFRESH is passed with no value, so the refresh runs with an empty
                         ' field value.
-                        RunToolsOption(fld, , , 300)
+                        RunToolsOption(fld, , , CtrlActions.COMBO_REFRESH)
                     Else
                         ' Clearing fld keeps non-refresh fields out of labelList.
                         fld = ""
