@@ -139,7 +139,7 @@ Class objSysLookups
         Dim labelList As New ArrayList
         Try
             ' The two lookup types, and the tables of the open database.
-            cFlds.FillComboListBox(New String() {gBase.LKUP_FILLIST, "CUSTOMOPTS"}, "Lookup_Type", True, True)
+            cFlds.FillComboListBox(New String() {gBase.LKUP_FILLIST, gBase.LKUP_CUSTOMOPTS}, "Lookup_Type", True, True)
             labelList.Add("Lookup_Type")
             cFlds.FillComboListBox(gBase.AppAllTables(False).Split("|"c), "Table_Name", True, True)
             labelList.Add("Table_Name")
