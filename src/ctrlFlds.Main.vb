@@ -245,8 +245,8 @@ Partial Class ctrlFlds
 
     ''' <summary>The number at the end of a code such as txt-script-5 or lst-8.</summary>
     Private Function LinesOf(ByVal code As String, ByVal defaultLines As Integer) As Integer
-        Dim n As String = code.Substring(code.LastIndexOf("-"c) + 1)
-        Return If(IsNumeric(n), Math.Max(1, CInt(n)), defaultLines)
+        Dim lastPart As String = code.Substring(code.LastIndexOf("-"c) + 1)
+        Return If(IsNumeric(lastPart), Math.Max(1, CInt(lastPart)), defaultLines)
     End Function
 
     Private Function WidthFactor(ByVal s As String) As Double
@@ -414,9 +414,9 @@ Partial Class ctrlFlds
         Return items
     End Function
 
-    Friend Sub SetFieldTextColor(ByVal c As Color, ByVal fieldName As String, ByVal b As Boolean)
+    Friend Sub SetFieldTextColor(ByVal textColor As Color, ByVal fieldName As String, ByVal b As Boolean)
         Dim ctrl As Control = FieldControl(fieldName)
-        If ctrl IsNot Nothing Then ctrl.ForeColor = c
+        If ctrl IsNot Nothing Then ctrl.ForeColor = textColor
     End Sub
 
     ''' <summary>Shows the field as required (bold label) or not.</summary>

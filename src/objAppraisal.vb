@@ -232,7 +232,7 @@ Class objAppraisal
         Dim fVisible() As String = _fldVisible.Split(New Char() {"|"c})
         Try
             Dim filter As String = mData.FILTER_ACTIVE
-            Dim tmpFilter As String = ""
+            Dim fld As String = ""
             Dim bCanSpecifyFilter As Boolean = True
             Dim bShowBlankOption As Boolean = True
             Dim i As Integer = 0
@@ -240,23 +240,23 @@ Class objAppraisal
             ' have at least as many entries as the controls string.
             For i = 0 To fControls.GetUpperBound(0)
                 If fVisible(i) = "x" Then
-                    tmpFilter = fNames(i)
+                    fld = fNames(i)
                     bCanSpecifyFilter = True
                     bShowBlankOption = True
 
                     ' For each visible refreshable combo, COMBO_REFRESH fills that combo straight
                     ' away. Its field name is then collected for FillListBoxes.
                     If fControls(i) = "cbo-refresh" Or fControls(i) = "cbo-refresh-" Then
-                        RunToolsOption(tmpFilter, "", "", CtrlActions.COMBO_REFRESH, "")
+                        RunToolsOption(fld, "", "", CtrlActions.COMBO_REFRESH, "")
                     Else
-                        tmpFilter = ""
+                        fld = ""
                     End If
 
-                    If tmpFilter.Length > 0 Then
-                        listListBoxList.Add(tmpFilter)
+                    If fld.Length > 0 Then
+                        listListBoxList.Add(fld)
                         If comboList IsNot Nothing Then
                             If comboList.Count > 0 Then
-                                cFlds.FillComboListBox(comboList, tmpFilter, bCanSpecifyFilter, bShowBlankOption)
+                                cFlds.FillComboListBox(comboList, fld, bCanSpecifyFilter, bShowBlankOption)
                                 comboList.Clear()
                             End If
                         End If

@@ -318,11 +318,11 @@ Friend MustInherit Class objTbl
     Friend Function DeleteDataRow(ByVal keyID As String, ByVal showMessages As Boolean) As Boolean
         If String.IsNullOrEmpty(keyID) Then Return False
         Dim prms As New Dictionary(Of String, Object) From {{"@key", keyID}}
-        Dim n As Integer = gData.ExecuteUpdateQuery(TableConnection(), "UPDATE " & _tableName & " SET IsDeleted = 'Yes' WHERE " & _keyFld & " = @key", showMessages, False, prms)
-        If n > 0 Then LoadNavigator(True, True)
+        Dim rowsDeleted As Integer = gData.ExecuteUpdateQuery(TableConnection(), "UPDATE " & _tableName & " SET IsDeleted = 'Yes' WHERE " & _keyFld & " = @key", showMessages, False, prms)
+        If rowsDeleted > 0 Then LoadNavigator(True, True)
         ' A deleted child row changes the parent's sums too (objAppraisal's item count and total).
-        If n > 0 AndAlso _parentTable.Length > 0 Then NotifyParent(gBase.ReadFieldValueByKey(_tableName, _parentKeyFld, keyID, False))
-        Return n > 0
+        If rowsDeleted > 0 AndAlso _parentTable.Length > 0 Then NotifyParent(gBase.ReadFieldValueByKey(_tableName, _parentKeyFld, keyID, False))
+        Return rowsDeleted > 0
     End Function
 
     ''' <summary>Byte values (attachments) of the record on the panel, by field: ShowRowOnForm keeps them for ReadRowFromForm.</summary>
