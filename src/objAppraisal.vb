@@ -232,7 +232,7 @@ Class objAppraisal
         Dim fVisible() As String = _fldVisible.Split(New Char() {"|"c})
         Try
             Dim filter As String = mData.FILTER_ACTIVE
-            Dim tmpFilter As String = ""
+            Dim fld As String = ""
             Dim bCanSpecifyFilter As Boolean = True
             Dim bShowBlankOption As Boolean = True
             Dim i As Integer = 0
@@ -240,23 +240,23 @@ Class objAppraisal
             ' have at least as many entries as the controls string.
             For i = 0 To fControls.GetUpperBound(0)
                 If fVisible(i) = "x" Then
-                    tmpFilter = fNames(i)
+                    fld = fNames(i)
                     bCanSpecifyFilter = True
                     bShowBlankOption = True
 
-                    ' For each visible refreshable combo, action 300 fills that combo straight
+                    ' For each visible refreshable combo, COMBO_REFRESH fills that combo straight
                     ' away. Its field name is then collected for FillListBoxes.
                     If fControls(i) = "cbo-refresh" Or fControls(i) = "cbo-refresh-" Then
-                        RunToolsOption(tmpFilter, "", "", 300, "")
+                        RunToolsOption(fld, "", "", CtrlActions.COMBO_REFRESH, "")
                     Else
-                        tmpFilter = ""
+                        fld = ""
                     End If
 
-                    If tmpFilter.Length > 0 Then
-                        listListBoxList.Add(tmpFilter)
+                    If fld.Length > 0 Then
+                        listListBoxList.Add(fld)
                         If comboList IsNot Nothing Then
                             If comboList.Count > 0 Then
-                                cFlds.FillComboListBox(comboList, tmpFilter, bCanSpecifyFilter, bShowBlankOption)
+                                cFlds.FillComboListBox(comboList, fld, bCanSpecifyFilter, bShowBlankOption)
                                 comboList.Clear()
                             End If
                         End If
@@ -342,11 +342,11 @@ Class objAppraisal
 
             Select Case ctrlAction
 
-                Case 100
+                Case CtrlActions.PARENT_USER
 
-                ' Action 200 resolves the chosen customer or insurer ID to its contact key and
+                ' PARENT_CHECK resolves the chosen customer or insurer ID to its contact key and
                 ' copies that contact's Full_Address into the matching address field.
-                Case 200
+                Case CtrlActions.PARENT_CHECK
                     Dim parentTblName As String = ""
                     Dim parentKeyFld As String = ""
                     Dim parentKeyValue As String = ""
@@ -376,9 +376,9 @@ Class objAppraisal
                         End If
                     End If
 
-                ' Action 300 rebuilds the pick list. Customers and insurers both come from active
+                ' COMBO_REFRESH rebuilds the pick list. Customers and insurers both come from active
                 ' contacts, filtered on Contact_Type containing "Customer" or "Insurer".
-                Case 300
+                Case CtrlActions.COMBO_REFRESH
                     Dim activeFilter As String = mData.FILTER_ACTIVE
                     Dim filterList As ArrayList = Nothing
                     Select Case fieldName
@@ -394,7 +394,7 @@ Class objAppraisal
                     _cFlds.FillComboListBox(filterList, fieldName, True, True)
                     filterList.Clear()
 
-                Case 400
+                Case CtrlActions.ADD_LOOKUP_VALUE
                     Dim parentTblName As String = ""
                     Dim parentKeyFld As String = ""
                     ' An empty field opens the contact editor for a new record. Otherwise the
@@ -420,25 +420,25 @@ Class objAppraisal
                         End If
                     End If
 
-                Case 500
+                Case CtrlActions.AUTONUM_RESEED
 
 
-                Case 600
+                Case CtrlActions.AUTONUM
 
 
-                Case 700
+                Case CtrlActions.GET_COPY_SOURCE
 
 
-                Case 800
+                Case CtrlActions.POPUP_COLOR_CHOOSER
                     gBase.ShowColorDialog(_cFlds, fieldName, fieldValue)
 
-                Case 900
+                Case CtrlActions.POPUP_TEXT_EDITOR
 
 
-                Case 915
+                Case CtrlActions.OPEN_MEDIA_FILE
 
 
-                Case 910
+                Case CtrlActions.OPEN_FILE_LOCATION
 
                 Case Else
                     Select Case fieldName
