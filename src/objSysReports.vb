@@ -227,7 +227,7 @@ Class objSysReports
 				fldEnabled = True
 				fldVisible = True
 				If arFldControls(idx) = "cbo-refresh" Or arFldControls(idx) = "cbo-refresh-" Then
-					Me.RunToolsOption(fldName, "", "", 300, "")
+					Me.RunToolsOption(fldName, "", "", CtrlActions.COMBO_REFRESH, "")
 
 				ElseIf arFldControls(idx) = "txt" Or arFldControls(idx).StartsWith("txt") = True Then
 					Me.TypeAheadFillList(fldName)
@@ -339,12 +339,12 @@ Class objSysReports
 					End If
 				Case Else
 					Select Case ctrlAction
-						Case 100
-						Case 200
-						Case 300
-						Case 400
-						Case 500
-						Case 600
+						Case CtrlActions.PARENT_USER
+						Case CtrlActions.PARENT_CHECK
+						Case CtrlActions.COMBO_REFRESH
+						Case CtrlActions.ADD_LOOKUP_VALUE
+						Case CtrlActions.AUTONUM_RESEED
+						Case CtrlActions.AUTONUM
 							' Under action code 600, the field name picks the handler.
 							Select Case fieldName
 								Case "Security_List"
@@ -388,10 +388,10 @@ Class objSysReports
 									_cFlds.SetFieldValue(newColor.ToArgb.ToString, "Default_Color")
 									_cFlds.SetFieldTextColor(newColor, "Default_Color", False)
 							End Select
-						Case 700
-						Case 800
-						Case 900
-						Case 910
+						Case CtrlActions.GET_COPY_SOURCE
+						Case CtrlActions.POPUP_COLOR_CHOOSER
+						Case CtrlActions.POPUP_TEXT_EDITOR
+						Case CtrlActions.OPEN_FILE_LOCATION
 							Dim isRequired As Boolean = True
 							If fieldName = "Use_Current_Connection" Then
 								' Choosing the current connection clears the stored source values
