@@ -469,16 +469,16 @@ Class objSysReports
 			If curType.Length > 0 Then
 				Dim curConnectionName As String = _cFlds.GetFieldValue("Data_Source_Name")
 				Dim csName As String = ""
-				Dim tmp As String = mData.SelectDatabaseByType(csName, curType, False, False, True, True)
+				Dim sourceName As String = mData.SelectDatabaseByType(csName, curType, False, False, True, True)
 				' The connection string is built again so that a non-trusted connection gets its
 				' login. Both values are stored only when name and string are non-empty.
-				If tmp.Length > 0 Then
+				If sourceName.Length > 0 Then
 					'run the create sub again to update the connection string with user/pwd if not a trusted connection.
-					csName = mData.CreateConnectionString(tmp, "", "", False, False, False, True, False)
+					csName = mData.CreateConnectionString(sourceName, "", "", False, False, False, True, False)
 				End If
 				'MESSAGE
-				If csName.Length > 0 And tmp.Length > 0 Then
-					_cFlds.SetFieldValue(tmp, "Data_Source_Name")
+				If csName.Length > 0 And sourceName.Length > 0 Then
+					_cFlds.SetFieldValue(sourceName, "Data_Source_Name")
 					_cFlds.SetFieldValue(csName, "Data_Source_Connection")
 				End If
 			Else
@@ -498,7 +498,7 @@ Class objSysReports
 	''' </summary>
 	Friend Function ActiveReports(ByRef sngList As ArrayList, ByRef rptList As ArrayList, ByVal tableName As String, Optional ByVal chartRptsOnly As Boolean = False) As Boolean
 		Dim retVal As Boolean = False
-		Dim f1 As String = ""
+		Dim rptFilter As String = ""
 		Dim dTbl As DataTable = Nothing
 		Dim userName As String = gBase.UserName
 
@@ -509,11 +509,11 @@ Class objSysReports
 			If chartRptsOnly = True Then tableName = _useToPrintChartOption
 			' An empty table name reads active reports for every table.
 			If tableName.Length > 0 Then
-				f1 = "Menu_Table = '" & tableName.Replace("'", "''") & "' AND " & mData.FILTER_ACTIVE
+				rptFilter = "Menu_Table = '" & tableName.Replace("'", "''") & "' AND " & mData.FILTER_ACTIVE
 			Else
-				f1 = mData.FILTER_ACTIVE
+				rptFilter = mData.FILTER_ACTIVE
 			End If
-			dTbl = Me.ReadTableData(False, 0, f1, _defSort)
+			dTbl = Me.ReadTableData(False, 0, rptFilter, _defSort)
 			If dTbl Is Nothing = False Then
 				If dTbl.Rows.Count > 0 Then
 					For Each rw As DataRow In dTbl.Rows
@@ -939,7 +939,7 @@ Class objSysReports
 	''' <param name="previewReport"></param>
 	''' <remarks></remarks>
 	Friend Sub RunChartReport(ByRef dtTbl As DataTable, ByVal reportName As String, ByVal reportTitle As String, ByVal previewReport As Boolean, Optional ByVal showMessages As Boolean = True)
-		Dim lFile As String = ""
+		Dim layoutFile As String = ""
 		Dim repData As System.Data.DataTable = Nothing
 		Try
 			If reportName.Length > 0 Then
@@ -949,7 +949,7 @@ Class objSysReports
 					' Exactly one undeleted chart report with this title must exist; with none or
 					' several, nothing prints.
 					If tbl.Rows.Count = 1 Then
-						If Me.ReadDesignParameters(tbl.Rows(0), repData, lFile, 0, "", showMessages) Then
+						If Me.ReadDesignParameters(tbl.Rows(0), repData, layoutFile, 0, "", showMessages) Then
 							If repData.Rows.Count > 0 Then
 								Dim fontColor As String = tbl.Rows(0)("Default_Color").ToString
 								Dim fontName As String = tbl.Rows(0)("Default_Font").ToString
@@ -957,7 +957,7 @@ Class objSysReports
 								Dim useTodayDate As Boolean = True
 								' The report's own query only checks that data exists. The
 								' caller's dtTbl is what gets printed, under reportTitle.
-								Me.PrintPreviewReport(dtTbl, lFile, reportTitle, "", previewReport, False, "", False, fontColor, fontName, "", "", "", reportTitle, showMessages, useTodayDate)
+								Me.PrintPreviewReport(dtTbl, layoutFile, reportTitle, "", previewReport, False, "", False, fontColor, fontName, "", "", "", reportTitle, showMessages, useTodayDate)
 							End If
 						Else
 							If showMessages Then
@@ -981,7 +981,7 @@ Class objSysReports
 		Dim keyID As String = ""
 		Dim layoutFile As String = ""
 		Dim fldName As String = ""
-		Dim fldValue As String = ""
+		Dim recordTableName As String = ""
 		Dim fontColor As String = ""
 		Dim fontName As String = ""
 		Dim reportID As String = ""
@@ -1028,7 +1028,7 @@ Class objSysReports
 						End If
 
 					End If
-					Me.PrintPreviewReport(dTbl, layoutFile, reportTitle, reportID, True, False, False, False, fontColor, fontName, keyID, fldValue, "", "", True, prtToday)
+					Me.PrintPreviewReport(dTbl, layoutFile, reportTitle, reportID, True, False, False, False, fontColor, fontName, keyID, recordTableName, "", "", True, prtToday)
 
 				End If
 			End If
@@ -1048,8 +1048,8 @@ Class objSysReports
 	''' </summary>
 	Friend Sub RunReports(ByVal sngReportList As ArrayList, ByVal fullReportList As ArrayList, ByVal currentRecordKeyID As String, ByVal tableName As String, ByVal showPreview As Boolean, ByVal directExportToPDF As Boolean, ByVal exportToPDFFolder As String, ByVal sendToMailbox As Boolean, Optional ByVal showMessages As Boolean = True)
 		Dim dtAll As System.Data.DataTable = Nothing
-		Dim kID As String = ""
-		Dim tbl As String = ""
+		Dim promptText As String = ""
+		Dim resultsText As String = ""
 		Dim i As Integer = 0
 		Dim rptCount As Integer = 0
 		Dim dRow As DataRow
@@ -1071,11 +1071,11 @@ Class objSysReports
 								For Each dRow In dtAll.Rows
 									If dRow("Report_Title").ToString = rTitle Then
 										Dim dTbl As System.Data.DataTable = Nothing
-										Dim lFile As String = ""
+										Dim layoutFile As String = ""
 										' No showMessages is passed here, so ReadDesignParameters
 										' stays silent; the "no data" message below still depends
 										' on showMessages.
-										If Me.ReadDesignParameters(dRow, dTbl, lFile, 0, currentRecordKeyID) Then
+										If Me.ReadDesignParameters(dRow, dTbl, layoutFile, 0, currentRecordKeyID) Then
 											If dTbl.Rows.Count > 0 Then
 												Dim fontColor As String = dRow("Default_Color").ToString
 												Dim fontName As String = dRow("Default_Font").ToString
@@ -1086,8 +1086,8 @@ Class objSysReports
 													prtToday = (useTodayDate = "1")
 												End If
 
-												Me.PrintPreviewReport(dTbl, lFile, rTitle, reportID, showPreview, directExportToPDF, exportToPDFFolder, sendToMailbox, fontColor, _
-													   fontName, currentRecordKeyID, tableName, kID, tbl, showMessages, prtToday)
+												Me.PrintPreviewReport(dTbl, layoutFile, rTitle, reportID, showPreview, directExportToPDF, exportToPDFFolder, sendToMailbox, fontColor, _
+													   fontName, currentRecordKeyID, tableName, promptText, resultsText, showMessages, prtToday)
 											End If
 										Else
 											If showMessages = True Then
@@ -1095,7 +1095,7 @@ Class objSysReports
 											End If
 										End If
 										dTbl = Nothing
-										lFile = ""
+										layoutFile = ""
 										Exit For
 									End If
 								Next
@@ -1110,8 +1110,8 @@ Class objSysReports
 								For Each dRow In dtAll.Rows
 									If dRow("Report_Title").ToString = rTitle Then
 										Dim dTbl As System.Data.DataTable = Nothing
-										Dim lFile As String = ""
-										If Me.ReadDesignParameters(dRow, dTbl, lFile, 0, "", showMessages) Then
+										Dim layoutFile As String = ""
+										If Me.ReadDesignParameters(dRow, dTbl, layoutFile, 0, "", showMessages) Then
 											If dTbl.Rows.Count > 0 Then
 												Dim fontColor As String = dRow("Default_Color").ToString
 												Dim fontName As String = dRow("Default_Font").ToString
@@ -1121,11 +1121,11 @@ Class objSysReports
 													Dim useTodayDate As String = gBase.CompanyUseDate
 													prtToday = (useTodayDate = "1")
 												End If
-												Me.PrintPreviewReport(dTbl, lFile, rTitle, reportID, showPreview, directExportToPDF, exportToPDFFolder, sendToMailbox, fontColor, fontName, currentRecordKeyID, tableName, kID, tbl, showMessages, prtToday)
+												Me.PrintPreviewReport(dTbl, layoutFile, rTitle, reportID, showPreview, directExportToPDF, exportToPDFFolder, sendToMailbox, fontColor, fontName, currentRecordKeyID, tableName, promptText, resultsText, showMessages, prtToday)
 											End If
 										End If
 										dTbl = Nothing
-										lFile = ""
+										layoutFile = ""
 										Exit For
 									End If
 								Next
@@ -1409,7 +1409,7 @@ Class objSysReports
 	End Sub
 
 	Friend Sub ReadFieldsFromTemplate(ByRef bAry() As Byte, ByVal reportTitle As String)
-		Dim sidebar As DataReports.Design.UserDesigner.EndUserDesigner = Nothing
+		Dim designer As DataReports.Design.UserDesigner.EndUserDesigner = Nothing
 		Dim sFields As String = ""
 		Dim sScriptFields As String = ""
 		Dim idx As Integer = 0
@@ -1440,12 +1440,12 @@ Class objSysReports
 							'read all fields from script
 
 							'this is the report designer control itself
-							sidebar = New DataReports.Design.UserDesigner.EndUserDesigner
+							designer = New DataReports.Design.UserDesigner.EndUserDesigner
 							' The layout is loaded into a designer instance only to read its
 							' script; Finally disposes it.
-							sidebar.LoadLayout(tmpPath)
+							designer.LoadLayout(tmpPath)
 
-							xmlText = CType(sidebar.Report, dbATReport).Script
+							xmlText = CType(designer.Report, dbATReport).Script
 							If xmlText.Length > 0 Then
 								xmlText = xmlText.Replace(vbCrLf, " ")
 								xmlText = xmlText.Replace(vbTab, " ")
@@ -1458,7 +1458,7 @@ Class objSysReports
 										' pair of double quotes, so _Report.Fields("Amount").Value
 										' gives Amount.
 										If scpt.ToUpper.StartsWith("_REPORT.FIELDS(") Then
-											Dim tmpScript As String = ""
+											Dim scriptFld As String = ""
 											Dim quoteLoop As Boolean = False
 											For idx = 0 To scpt.Length - 1
 												inChar = scpt.Substring(idx, 1)
@@ -1470,14 +1470,14 @@ Class objSysReports
 													End If
 												Else
 													If quoteLoop = True Then
-														tmpScript = tmpScript & inChar
+														scriptFld = scriptFld & inChar
 													End If
 												End If
 											Next
-											tmpScript = tmpScript.Trim()
+											scriptFld = scriptFld.Trim()
 											' These three names are left out of the list.
-											If tmpScript = "MyDateFld" OrElse tmpScript = "MyTextFld" OrElse tmpScript = "field_name" Then Continue For
-											If tmpScript.Length > 0 Then sScriptFields = sScriptFields & tmpScript & "|"
+											If scriptFld = "MyDateFld" OrElse scriptFld = "MyTextFld" OrElse scriptFld = "field_name" Then Continue For
+											If scriptFld.Length > 0 Then sScriptFields = sScriptFields & scriptFld & "|"
 										End If
 									End If
 								Next
@@ -1530,9 +1530,9 @@ Class objSysReports
 			Catch ex As Exception
 				gLogs.WriteToLog(ex)
 			Finally
-				If sidebar IsNot Nothing Then
-					sidebar.Dispose()
-					sidebar = Nothing
+				If designer IsNot Nothing Then
+					designer.Dispose()
+					designer = Nothing
 				End If
 			End Try
 		End If
