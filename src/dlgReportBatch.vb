@@ -16,8 +16,8 @@ Friend Class dlgReportBatch
     Friend txtHistory As New TextBox With {.Width = 380}
     Friend btnOK As New Button With {.Text = "OK", .DialogResult = DialogResult.OK}
 
-    Friend Function SelectBatchPDFOptions(ByRef outputFolder As String, ByRef fileNameFld As String, ByRef multiEnabled As Boolean,
-                                          ByRef dpEnabled As Boolean, ByRef dupCheckQuery As String, ByRef dupFolder As String,
+    Friend Function SelectBatchPDFOptions(ByRef outputFolder As String, ByRef fileNameFld As String, ByRef appendDateEnabled As Boolean,
+                                          ByRef prependDateEnabled As Boolean, ByRef dupCheckQuery As String, ByRef dupFolder As String,
                                           ByRef historyFile As String, ByVal reportTitle As String, ByVal fldNames() As String,
                                           ByVal reportKeyID As String) As Boolean
         Dim section As String = "BatchPrint_" & reportKeyID
@@ -66,15 +66,15 @@ Friend Class dlgReportBatch
             outputFolder = txtFolder.Text.Trim
             If Not (outputFolder.EndsWith("\") OrElse outputFolder.EndsWith("/")) Then outputFolder = outputFolder & "\"
             fileNameFld = cboFileName.Text.Trim
-            multiEnabled = chkAppendDate.Checked
-            dpEnabled = chkPrependDate.Checked
+            appendDateEnabled = chkAppendDate.Checked
+            prependDateEnabled = chkPrependDate.Checked
             dupCheckQuery = txtQuery.Text.Trim
             dupFolder = txtDupFolder.Text.Trim
             historyFile = txtHistory.Text.Trim
             gPrefs.UserPrefSave(section, "OutputFolder", txtFolder.Text.Trim)
             gPrefs.UserPrefSave(section, "FileName", fileNameFld)
-            gPrefs.UserPrefSave(section, "AppendDate", If(multiEnabled, "Yes", "No"))
-            gPrefs.UserPrefSave(section, "PrependDate", If(dpEnabled, "Yes", "No"))
+            gPrefs.UserPrefSave(section, "AppendDate", If(appendDateEnabled, "Yes", "No"))
+            gPrefs.UserPrefSave(section, "PrependDate", If(prependDateEnabled, "Yes", "No"))
             gPrefs.UserPrefSave(section, "DupCheckQuery", dupCheckQuery)
             gPrefs.UserPrefSave(section, "DupFolder", dupFolder)
             gPrefs.UserPrefSave(section, "HistoryFile", historyFile)

@@ -1597,8 +1597,8 @@ Class objSysReports
 		Dim dbCnnStr As String = mData.CurrentConnectionString
 		Dim dbType As String = ""
 		Dim dtTbl As DataTable = Nothing
-		Dim multiEnabled As Boolean = False
-		Dim dpEnabled As Boolean = False
+		Dim appendDateEnabled As Boolean = False
+		Dim prependDateEnabled As Boolean = False
 		Dim dupFolder As String = ""
 		Dim aryExisting() As String = Nothing
 		Dim dupCheckEnabled As Boolean = False
@@ -1663,7 +1663,7 @@ Class objSysReports
 					aryFldNames = mData.ReadFieldNamesFromQuery(mainQry)
 				End If
 				Dim dlg As New dlgReportBatch
-				If dlg.SelectBatchPDFOptions(outputFolder, expFileNameFld, multiEnabled, dpEnabled, expFileNameDupCheckQuery, dupFolder, expFileNameDupCheckFile, reportTitle, aryFldNames, reportKeyID) = False Then outputFolder = ""
+				If dlg.SelectBatchPDFOptions(outputFolder, expFileNameFld, appendDateEnabled, prependDateEnabled, expFileNameDupCheckQuery, dupFolder, expFileNameDupCheckFile, reportTitle, aryFldNames, reportKeyID) = False Then outputFolder = ""
 				aryFldNames = Nothing
 				dlg = Nothing
 				If outputFolder.Length = 0 Then Exit Sub
@@ -1756,14 +1756,14 @@ Class objSysReports
 							start = Date.Now
 							File.AppendAllText(expFileNameDupCheckFile, vbCrLf & "***Batch File Started: " & start.ToString & vbCrLf & "***" & StrDup(60, "-") & vbCrLf)
 
-							If multiEnabled = True Or dpEnabled = True Then
+							If appendDateEnabled = True Or prependDateEnabled = True Then
 								Dim tmpDate As Date = Date.Today
-								' datePrefix is today's date as yyyy_MM_dd. With multiEnabled it
-								' becomes a suffix ("Name_yyyy_MM_dd.pdf"), and with dpEnabled a
-								' prefix ("yyyy_MM_dd_Name.pdf"). multiEnabled wins when both are
+								' datePrefix is today's date as yyyy_MM_dd. With appendDateEnabled it
+								' becomes a suffix ("Name_yyyy_MM_dd.pdf"), and with prependDateEnabled a
+								' prefix ("yyyy_MM_dd_Name.pdf"). appendDateEnabled wins when both are
 								' set.
 								datePrefix = tmpDate.Year.ToString & "_" & tmpDate.Month.ToString.PadLeft(2, "0") & "_" & tmpDate.Day.ToString.PadLeft(2, "0")
-								If multiEnabled = True Then
+								If appendDateEnabled = True Then
 									datePrefix = "_" & datePrefix
 								Else
 									datePrefix = datePrefix & "_"
@@ -1866,11 +1866,11 @@ Class objSysReports
 													tmpTitle = gCalcs.ReplaceFieldNamesWithValues(dTempTbl.Rows(row), fNames, fTypes, expFileNameFld)
 												End If
 												tmpTitle = gText.CleanupFileName(tmpTitle)
-												If multiEnabled Then
+												If appendDateEnabled Then
 
 													outputFldr = outputFolder & tmpTitle & datePrefix & ".pdf"
 
-												ElseIf dpEnabled Then
+												ElseIf prependDateEnabled Then
 
 													outputFldr = outputFolder & datePrefix & tmpTitle & ".pdf"
 
