@@ -109,8 +109,8 @@ Friend Class dlgReportBatch
                                           If dlg.ShowDialog = DialogResult.OK Then txt.Text = dlg.SelectedPath
                                       End Using
                                   Else
-                                      Dim f As String = gDialogs.ShowSaveDialog("History File", ".txt", "", "BatchHistory.txt")
-                                      If f.Length > 0 Then txt.Text = f
+                                      Dim historyPath As String = gDialogs.ShowSaveDialog("History File", ".txt", "", "BatchHistory.txt")
+                                      If historyPath.Length > 0 Then txt.Text = historyPath
                                   End If
                               End Sub
         pnl.Controls.AddRange(New Control() {txt, btn})

@@ -1677,8 +1677,8 @@ Class objSysReports
 				' "ReportList_" plus the current time and cleaned to a valid file name. Nothing
 				' from earlier runs is skipped in that case.
 				If expFileNameDupCheckFile.Length = 0 Then
-					Dim tmpFIle As String = gText.CleanupFileName("ReportList_" & Date.Now.ToString)
-					expFileNameDupCheckFile = outputFolder & tmpFIle & ".txt"
+					Dim historyName As String = gText.CleanupFileName("ReportList_" & Date.Now.ToString)
+					expFileNameDupCheckFile = outputFolder & historyName & ".txt"
 				Else
 					If File.Exists(expFileNameDupCheckFile) Then
 						' Every non-empty line of an existing history file that does not start
