@@ -130,15 +130,15 @@ Partial Class dlgSetup
     End Sub
 
     Private Sub cboVersion_DropDownClosed(sender As Object, e As EventArgs) Handles cboVersion.DropDownClosed
-        Dim txt As String = cboVersion.Text
+        Dim versionText As String = cboVersion.Text
         ' The checks run in order and the first match wins. Text containing both "5" and "7" maps
         ' to 5. Text with none of the three digits gives 0, which empties the list and disables
         ' the import button.
-        If txt.Contains("5") Then
+        If versionText.Contains("5") Then
             _versionToRun = 5
-        ElseIf txt.Contains("6") Then
+        ElseIf versionText.Contains("6") Then
             _versionToRun = 6
-        ElseIf txt.Contains("7") Then
+        ElseIf versionText.Contains("7") Then
             _versionToRun = 7
         Else
             _versionToRun = 0
@@ -184,10 +184,10 @@ Partial Class dlgSetup
         If _versionToRun <> 5 Then
             patterns = ".sdb|.mdb"
         End If
-        Dim s As String = gDialogs.ShowOpenDialog("Select A Database", patterns, startPath, False)
+        Dim chosenPath As String = gDialogs.ShowOpenDialog("Select A Database", patterns, startPath, False)
         ' An empty result leaves the current path in place.
-        If s.Length > 0 Then
-            txtVersion.Text = s
+        If chosenPath.Length > 0 Then
+            txtVersion.Text = chosenPath
         End If
         Me.btnVersion.Enabled = _versionToRun > 0 And Me.txtVersion.Text.Length > 0
     End Sub

@@ -24,7 +24,7 @@ Partial Friend Class dlgSetup
                     Dim strFld As String = _contactFields(nx)
                     If strListFields.Contains("|" & strFld & "|") Then
                         ' Controls are found by name: "lbl" plus the field for the label, "btn"
-                        ' plus the field for the button, and the bare field name for the text box.
+                        ' plus the field for the button, and the bare field name for the list box.
                         ' A field without a label control is skipped entirely.
                         Dim lbl As Control = pnlContacts.Controls("lbl" & strFld)
                         If lbl IsNot Nothing Then
@@ -53,10 +53,10 @@ Partial Friend Class dlgSetup
                                     btn.BackColor = Color.LightGray
                                 End If
                             End If
-                            Dim txtBox As Control = pnlContacts.Controls(strFld)
-                            If txtBox IsNot Nothing Then
-                                txtBox.Enabled = blnEnabled
-                                txtBox.ForeColor = fColor
+                            Dim listBx As Control = pnlContacts.Controls(strFld)
+                            If listBx IsNot Nothing Then
+                                listBx.Enabled = blnEnabled
+                                listBx.ForeColor = fColor
                             End If
                         End If
                     End If
@@ -92,10 +92,10 @@ Partial Friend Class dlgSetup
                                     btn.BackColor = Color.LightGray
                                 End If
                             End If
-                            Dim txtBox As Control = pnlContacts.Controls(strFld)
-                            If txtBox IsNot Nothing Then
-                                txtBox.Enabled = blnEnabled
-                                txtBox.ForeColor = fColor
+                            Dim listBx As Control = pnlContacts.Controls(strFld)
+                            If listBx IsNot Nothing Then
+                                listBx.Enabled = blnEnabled
+                                listBx.ForeColor = fColor
                             End If
                         End If
                     End If
@@ -131,10 +131,10 @@ Partial Friend Class dlgSetup
                                     btn.BackColor = Color.LightGray
                                 End If
                             End If
-                            Dim txtBox As Control = pnlAppraisals.Controls(strFld)
-                            If txtBox IsNot Nothing Then
-                                txtBox.Enabled = blnEnabled
-                                txtBox.ForeColor = fColor
+                            Dim listBx As Control = pnlAppraisals.Controls(strFld)
+                            If listBx IsNot Nothing Then
+                                listBx.Enabled = blnEnabled
+                                listBx.ForeColor = fColor
                             End If
                         End If
                     End If
@@ -168,10 +168,10 @@ Partial Friend Class dlgSetup
                                     btn.BackColor = Color.LightGray
                                 End If
                             End If
-                            Dim txtBox As Control = pnlAppraisals.Controls(strFld)
-                            If txtBox IsNot Nothing Then
-                                txtBox.Enabled = blnEnabled
-                                txtBox.ForeColor = fColor
+                            Dim listBx As Control = pnlAppraisals.Controls(strFld)
+                            If listBx IsNot Nothing Then
+                                listBx.Enabled = blnEnabled
+                                listBx.ForeColor = fColor
                             End If
                         End If
                     End If

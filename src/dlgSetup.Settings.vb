@@ -2,7 +2,7 @@ Partial Friend Class dlgSetup
     Inherits baseDlg
 
     Private Sub ReadSettings()
-        Dim arr() As String = Nothing
+        Dim listFieldNames() As String = Nothing
         Dim tblName As String = ""
         Dim sysTable As String = ""
         Dim fldList As String = ""
@@ -79,13 +79,13 @@ Partial Friend Class dlgSetup
                 If tblName.Length > 0 Then
                     ' Each field name selects a list box. For example, "Country|County" configures
                     ' two list boxes.
-                    arr = fldList.Split("|")
-                    For fldNdx = 0 To arr.GetUpperBound(0)
+                    listFieldNames = fldList.Split("|")
+                    For fldNdx = 0 To listFieldNames.GetUpperBound(0)
 
                         currCtrl = Nothing
                         ' Yields Nothing when no child control has this name, so that field is
                         ' skipped. A control found here is assumed to be a ListBox.
-                        currCtrl = parenCtrl.Controls.Item(arr(fldNdx))
+                        currCtrl = parenCtrl.Controls.Item(listFieldNames(fldNdx))
                         If currCtrl IsNot Nothing Then
 
                             'configure listbox for the table and field
@@ -96,7 +96,7 @@ Partial Friend Class dlgSetup
                                 ' order. Saving reads them back in this sorted order.
                                 .Sorted = True
 
-                                items = gBase.SysLookupsCustomSetting(sysTable, tblName, arr(fldNdx))
+                                items = gBase.SysLookupsCustomSetting(sysTable, tblName, listFieldNames(fldNdx))
                                 If items IsNot Nothing Then
                                     For Each itm As String In items
                                         ' Empty stored values are dropped rather than shown as
@@ -117,7 +117,7 @@ Partial Friend Class dlgSetup
                         End If
 
                     Next
-                    arr = Nothing
+                    listFieldNames = Nothing
 
                 End If
 
@@ -128,7 +128,7 @@ Partial Friend Class dlgSetup
             gLogs.WriteToLog(ex, True, "")
 
         Finally
-            arr = Nothing
+            listFieldNames = Nothing
             Cursor = Cursors.Default
             ' Runs even after a failure, so the save buttons always reflect the current change
             ' flags.
@@ -191,7 +191,7 @@ Partial Friend Class dlgSetup
         Dim bRes As Boolean = True
         Dim sysTable As String = gBase.LKUP_FILLIST
         Dim fldList As String = ""
-        Dim arr() As String = Nothing
+        Dim listFieldNames() As String = Nothing
         Dim parenCtrl As TableLayoutPanel = Nothing
         Dim k As Integer = 0
 
@@ -218,12 +218,12 @@ Partial Friend Class dlgSetup
 
             ' Saves every list field of the table: the listed names plus each list box's current
             ' values.
-            arr = fldList.Split("|")
-            For k = 0 To arr.GetUpperBound(0)
+            listFieldNames = fldList.Split("|")
+            For k = 0 To listFieldNames.GetUpperBound(0)
 
                 Dim currCtrl As Control
                 currCtrl = Nothing
-                currCtrl = parenCtrl.Controls.Item(arr(k))
+                currCtrl = parenCtrl.Controls.Item(listFieldNames(k))
                 If currCtrl Is Nothing Then Continue For
 
                 'get the items from the list and save them
@@ -243,8 +243,8 @@ Partial Friend Class dlgSetup
                     ' A failed field is reported and the remaining fields are still saved. The
                     ' result is False if any field failed. The message turns "Item_Category" into
                     ' "Item Category".
-                    If gBase.SysSaveCustomSetting(sysTable, tblName, arr(k), "", listItems) = False Then
-                        MessageBox.Show("The data for the list of " & arr(k).Replace("_", " ") & " values was not successfully saved.", "Unknown Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    If gBase.SysSaveCustomSetting(sysTable, tblName, listFieldNames(k), "", listItems) = False Then
+                        MessageBox.Show("The data for the list of " & listFieldNames(k).Replace("_", " ") & " values was not successfully saved.", "Unknown Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         bRes = False
                     End If
 
@@ -256,7 +256,7 @@ Partial Friend Class dlgSetup
             gLogs.WriteToLog(ex, True, "")
             bRes = False
         Finally
-            arr = Nothing
+            listFieldNames = Nothing
         End Try
 
         Return bRes
@@ -346,17 +346,17 @@ Partial Friend Class dlgSetup
                             If .Items.Contains(_listItems.Item(i)) = False Then
                                 .Items.Add(_listItems.Item(i))
 
-                                Dim strTbl As String = _selectedList.Name
+                                Dim listName As String = _selectedList.Name
                                 ' The table is chosen by whether the list box name occurs in a
                                 ' table's field-list string. The checks run in this order and the
                                 ' first match wins.
-                                If _contactListFields.Contains(strTbl) Then
+                                If _contactListFields.Contains(listName) Then
                                     _contactsChanged = True
-                                ElseIf _contactNotesListFields.Contains(strTbl) Then
+                                ElseIf _contactNotesListFields.Contains(listName) Then
                                     _contactNotesChanged = True
-                                ElseIf _appraisalListFields.Contains(strTbl) Then
+                                ElseIf _appraisalListFields.Contains(listName) Then
                                     _appraisalsChanged = True
-                                ElseIf _appraisalItmsListFields.Contains(strTbl) Then
+                                ElseIf _appraisalItmsListFields.Contains(listName) Then
                                     _appraisalItmsChanged = True
                                 End If
                             End If
@@ -654,19 +654,19 @@ Partial Friend Class dlgSetup
     Private Sub ContactsAddItem(sender As Object, e As System.EventArgs) Handles btnCommunication_Type.Click, btnClassification.Click, btnCountry.Click, btnCounty.Click, btnIndustry_Type.Click, btnFinance_Terms.Click
         Dim btn As Button = CType(sender, Button)
 
-        Dim lblName As String = btn.Name.Replace("btn", "")
-        Dim labelname As String = lblName.Replace("_", " ")
+        Dim fieldName As String = btn.Name.Replace("btn", "")
+        Dim labelname As String = fieldName.Replace("_", " ")
         Dim newItem As String = ""
         Dim strRes As String = ""
 
         Try
-            Dim lbl As Control = pnlContacts.Controls.Item("lbl" & lblName)
+            Dim lbl As Control = pnlContacts.Controls.Item("lbl" & fieldName)
             If lbl IsNot Nothing Then labelname = lbl.Text
             ' Cancelling the input box returns an empty string, so nothing is added.
             newItem = InputBox("Enter a new " & labelname & ":", "Add List Value", "")
 
             If newItem.Length > 0 Then
-                Dim ctrl As Control = pnlContacts.Controls.Item(lblName)
+                Dim ctrl As Control = pnlContacts.Controls.Item(fieldName)
                 If ctrl IsNot Nothing Then
                     With CType(ctrl, ListBox)
                         ' String comparison is case-sensitive, so "Oak" and "oak" are both kept.
@@ -674,7 +674,7 @@ Partial Friend Class dlgSetup
                             .Items.Add(newItem)
 
                             'flag that this table's settings have changed
-                            Select Case lblName
+                            Select Case fieldName
                                 ' Communication_Type belongs to the contact notes table. Every
                                 ' other list here belongs to the contacts table.
                                 Case "Communication_Type"
@@ -712,24 +712,24 @@ Partial Friend Class dlgSetup
     Private Sub AppraisalsAddItem(sender As Object, e As System.EventArgs) Handles btnAppraisal_Status.Click, btnItem_Category.Click, btnItem_Condition.Click, btnItem_Unit.Click
         Dim btn As Button = CType(sender, Button)
 
-        Dim lblName As String = btn.Name.Replace("btn", "")
-        Dim labelname As String = lblName.Replace("_", " ")
+        Dim fieldName As String = btn.Name.Replace("btn", "")
+        Dim labelname As String = fieldName.Replace("_", " ")
         Dim newItem As String = ""
 
         Try
-            Dim lbl As Control = pnlAppraisals.Controls.Item("lbl" & lblName)
+            Dim lbl As Control = pnlAppraisals.Controls.Item("lbl" & fieldName)
             If lbl IsNot Nothing Then labelname = lbl.Text
             newItem = InputBox("Enter a new " & labelname & ":", "Add List Value", "")
 
             If newItem.Length > 0 Then
-                Dim ctrl As Control = pnlAppraisals.Controls.Item(lblName)
+                Dim ctrl As Control = pnlAppraisals.Controls.Item(fieldName)
                 If ctrl IsNot Nothing Then
                     With CType(ctrl, ListBox)
                         If .Items.Contains(newItem) = False Then
                             .Items.Add(newItem)
 
                             'flag that this table's settings have changed
-                            Select Case lblName
+                            Select Case fieldName
                                 ' Appraisal_Status belongs to the appraisals table. Every other
                                 ' list here belongs to the appraisal items table.
                                 Case "Appraisal_Status"
