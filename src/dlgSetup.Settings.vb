@@ -241,8 +241,8 @@ Partial Friend Class dlgSetup
                     End If
 
                     ' A failed field is reported and the remaining fields are still saved. The
-                    ' result is False if any field failed. The message turns "Item_Category" into
-                    ' "Item Category".
+                    ' result is False if any field failed. The message turns "Item_Type" into
+                    ' "Item Type".
                     If gBase.SysSaveCustomSetting(sysTable, tblName, listFieldNames(k), "", listItems) = False Then
                         MessageBox.Show("The data for the list of " & listFieldNames(k).Replace("_", " ") & " values was not successfully saved.", "Unknown Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         bRes = False

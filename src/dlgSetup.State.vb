@@ -23,8 +23,8 @@ Partial Friend Class dlgSetup
     Dim _contactsTblName As String = gApp._tblContacts
 
     ''' <summary>
-    ''' Each pipe-separated name here is also the name of a ListBox field declared below. The other
-    ''' list-field strings follow the same pattern.
+    ''' Each pipe-separated name here is also the Name of a list box, as InitializeComponent sets it.
+    ''' The other list-field strings follow the same pattern.
     ''' </summary>
     Dim _contactListFields As String = "County|Country|Finance_Terms|Industry_Type|Classification"
 
