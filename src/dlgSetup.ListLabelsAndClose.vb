@@ -300,7 +300,6 @@ Partial Friend Class dlgSetup
 
     Private Function ValidateInput() As Boolean
         Dim blnResult As Boolean = False
-        Dim strError As String = ""
         Try
             ' Before loading finishes nothing is written, and the stored settings stay as they
             ' were while OK still closes.

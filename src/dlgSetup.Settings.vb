@@ -8,7 +8,6 @@ Partial Friend Class dlgSetup
         Dim fldList As String = ""
         Dim isAdmin As Boolean = gBase.UserIsAdmin()
         Dim isEnabled As Boolean = False
-        Dim sqlServerIsVisible As Boolean = True
         Dim ndx As Integer = 0
         Dim fldNdx As Integer = 0
 
@@ -406,7 +405,6 @@ Partial Friend Class dlgSetup
 
     Private Sub LoadFormEditor(tableName As String, Optional sectionTag As String = "")
         Dim bAdded As Boolean = False
-        Dim ndx As Integer = 0
 
         Try
             ' Hidden while the editor is reloaded. Finally shows it again even on failure or for a
@@ -469,7 +467,6 @@ Partial Friend Class dlgSetup
     ''' "Town".
     ''' </summary>
     Private Sub FieldOptionsUpdated(settingsWereUpdated As Boolean, tableName As String, sectionTag As String, fldNames As String, customLabels As String, customVisible As String)
-        Dim ndx As Integer = 0
 
         Try
             ' When the editor reports no update, the cached arrays and list boxes are left as they
@@ -657,7 +654,6 @@ Partial Friend Class dlgSetup
         Dim fieldName As String = btn.Name.Replace("btn", "")
         Dim labelname As String = fieldName.Replace("_", " ")
         Dim newItem As String = ""
-        Dim strRes As String = ""
 
         Try
             Dim lbl As Control = pnlContacts.Controls.Item("lbl" & fieldName)
