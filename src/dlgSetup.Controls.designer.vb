@@ -40,12 +40,12 @@ Partial Class dlgSetup
     Friend WithEvents Item_Unit As System.Windows.Forms.ListBox
     Friend WithEvents btnItem_Unit As System.Windows.Forms.Button
     Friend WithEvents Label17 As System.Windows.Forms.Label
-    Friend WithEvents Item_Category As System.Windows.Forms.ListBox
-    Friend WithEvents btnItem_Category As System.Windows.Forms.Button
+    Friend WithEvents Item_Type As System.Windows.Forms.ListBox
+    Friend WithEvents btnItem_Type As System.Windows.Forms.Button
     Friend WithEvents Label19 As System.Windows.Forms.Label
     Friend WithEvents lblAppraisal_Status As System.Windows.Forms.Label
     Friend WithEvents lblItem_Unit As System.Windows.Forms.Label
-    Friend WithEvents lblItem_Category As System.Windows.Forms.Label
+    Friend WithEvents lblItem_Type As System.Windows.Forms.Label
     Friend WithEvents Label27 As System.Windows.Forms.Label
     Friend WithEvents lblItem_Condition As System.Windows.Forms.Label
     Friend WithEvents Item_Condition As System.Windows.Forms.ListBox

@@ -705,7 +705,7 @@ Partial Friend Class dlgSetup
 
     End Sub
 
-    Private Sub AppraisalsAddItem(sender As Object, e As System.EventArgs) Handles btnAppraisal_Status.Click, btnItem_Category.Click, btnItem_Condition.Click, btnItem_Unit.Click
+    Private Sub AppraisalsAddItem(sender As Object, e As System.EventArgs) Handles btnAppraisal_Status.Click, btnItem_Type.Click, btnItem_Condition.Click, btnItem_Unit.Click
         Dim btn As Button = CType(sender, Button)
 
         Dim fieldName As String = btn.Name.Replace("btn", "")

@@ -98,12 +98,12 @@ Partial Class dlgSetup
         Me.Item_Unit = New System.Windows.Forms.ListBox()
         Me.btnItem_Unit = New System.Windows.Forms.Button()
         Me.Label17 = New System.Windows.Forms.Label()
-        Me.Item_Category = New System.Windows.Forms.ListBox()
-        Me.btnItem_Category = New System.Windows.Forms.Button()
+        Me.Item_Type = New System.Windows.Forms.ListBox()
+        Me.btnItem_Type = New System.Windows.Forms.Button()
         Me.Label19 = New System.Windows.Forms.Label()
         Me.lblAppraisal_Status = New System.Windows.Forms.Label()
         Me.lblItem_Unit = New System.Windows.Forms.Label()
-        Me.lblItem_Category = New System.Windows.Forms.Label()
+        Me.lblItem_Type = New System.Windows.Forms.Label()
         Me.Label27 = New System.Windows.Forms.Label()
         Me.lblItem_Condition = New System.Windows.Forms.Label()
         Me.Item_Condition = New System.Windows.Forms.ListBox()
@@ -1328,12 +1328,12 @@ Partial Class dlgSetup
         Me.pnlAppraisals.Controls.Add(Me.Item_Unit, 3, 3)
         Me.pnlAppraisals.Controls.Add(Me.btnItem_Unit, 4, 3)
         Me.pnlAppraisals.Controls.Add(Me.Label17, 0, 1)
-        Me.pnlAppraisals.Controls.Add(Me.Item_Category, 3, 5)
-        Me.pnlAppraisals.Controls.Add(Me.btnItem_Category, 4, 5)
+        Me.pnlAppraisals.Controls.Add(Me.Item_Type, 3, 5)
+        Me.pnlAppraisals.Controls.Add(Me.btnItem_Type, 4, 5)
         Me.pnlAppraisals.Controls.Add(Me.Label19, 3, 1)
         Me.pnlAppraisals.Controls.Add(Me.lblAppraisal_Status, 0, 2)
         Me.pnlAppraisals.Controls.Add(Me.lblItem_Unit, 3, 2)
-        Me.pnlAppraisals.Controls.Add(Me.lblItem_Category, 3, 4)
+        Me.pnlAppraisals.Controls.Add(Me.lblItem_Type, 3, 4)
         Me.pnlAppraisals.Controls.Add(Me.Label27, 0, 0)
         Me.pnlAppraisals.Controls.Add(Me.lblItem_Condition, 3, 6)
         Me.pnlAppraisals.Controls.Add(Me.Item_Condition, 3, 7)
@@ -1474,35 +1474,35 @@ Partial Class dlgSetup
         Me.Label17.TabIndex = 12
         Me.Label17.Text = "Appraisals"
         '
-        'Item_Category
+        'Item_Type
         '
-        Me.Item_Category.Anchor = System.Windows.Forms.AnchorStyles.Left
-        Me.Item_Category.BackColor = System.Drawing.Color.White
-        Me.Item_Category.ForeColor = System.Drawing.Color.Black
-        Me.Item_Category.FormattingEnabled = True
-        Me.Item_Category.ItemHeight = 15
-        Me.Item_Category.Location = New System.Drawing.Point(305, 228)
-        Me.Item_Category.Name = "Item_Type"
-        Me.Item_Category.Size = New System.Drawing.Size(196, 109)
-        Me.Item_Category.TabIndex = 5
-        Me.Item_Category.Tag = "Appraisal_Items"
+        Me.Item_Type.Anchor = System.Windows.Forms.AnchorStyles.Left
+        Me.Item_Type.BackColor = System.Drawing.Color.White
+        Me.Item_Type.ForeColor = System.Drawing.Color.Black
+        Me.Item_Type.FormattingEnabled = True
+        Me.Item_Type.ItemHeight = 15
+        Me.Item_Type.Location = New System.Drawing.Point(305, 228)
+        Me.Item_Type.Name = "Item_Type"
+        Me.Item_Type.Size = New System.Drawing.Size(196, 109)
+        Me.Item_Type.TabIndex = 5
+        Me.Item_Type.Tag = "Appraisal_Items"
         '
-        'btnItem_Category
+        'btnItem_Type
         '
-        Me.btnItem_Category.Anchor = System.Windows.Forms.AnchorStyles.Left
-        Me.btnItem_Category.BackColor = System.Drawing.Color.WhiteSmoke
-        Me.btnItem_Category.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.btnItem_Category.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnItem_Category.ForeColor = System.Drawing.Color.Black
-        Me.btnItem_Category.Location = New System.Drawing.Point(506, 269)
-        Me.btnItem_Category.Margin = New System.Windows.Forms.Padding(2)
-        Me.btnItem_Category.Name = "btnItem_Type"
-        Me.btnItem_Category.Size = New System.Drawing.Size(56, 26)
-        Me.btnItem_Category.TabIndex = 4
-        Me.btnItem_Category.Tag = ""
-        Me.btnItem_Category.Text = "Add"
-        Me.btnItem_Category.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageBeforeText
-        Me.btnItem_Category.UseVisualStyleBackColor = False
+        Me.btnItem_Type.Anchor = System.Windows.Forms.AnchorStyles.Left
+        Me.btnItem_Type.BackColor = System.Drawing.Color.WhiteSmoke
+        Me.btnItem_Type.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.btnItem_Type.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnItem_Type.ForeColor = System.Drawing.Color.Black
+        Me.btnItem_Type.Location = New System.Drawing.Point(506, 269)
+        Me.btnItem_Type.Margin = New System.Windows.Forms.Padding(2)
+        Me.btnItem_Type.Name = "btnItem_Type"
+        Me.btnItem_Type.Size = New System.Drawing.Size(56, 26)
+        Me.btnItem_Type.TabIndex = 4
+        Me.btnItem_Type.Tag = ""
+        Me.btnItem_Type.Text = "Add"
+        Me.btnItem_Type.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageBeforeText
+        Me.btnItem_Type.UseVisualStyleBackColor = False
         '
         'Label19
         '
@@ -1540,17 +1540,17 @@ Partial Class dlgSetup
         Me.lblItem_Unit.TabIndex = 14
         Me.lblItem_Unit.Text = "Unit of Measure"
         '
-        'lblItem_Category
+        'lblItem_Type
         '
-        Me.lblItem_Category.Anchor = System.Windows.Forms.AnchorStyles.Left
-        Me.lblItem_Category.AutoSize = True
-        Me.lblItem_Category.Font = New System.Drawing.Font("Arial", 9.0!, CType((System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Italic), System.Drawing.FontStyle), System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.lblItem_Category.ForeColor = System.Drawing.Color.Black
-        Me.lblItem_Category.Location = New System.Drawing.Point(305, 205)
-        Me.lblItem_Category.Name = "lblItem_Type"
-        Me.lblItem_Category.Size = New System.Drawing.Size(63, 15)
-        Me.lblItem_Category.TabIndex = 20
-        Me.lblItem_Category.Text = "Item Type"
+        Me.lblItem_Type.Anchor = System.Windows.Forms.AnchorStyles.Left
+        Me.lblItem_Type.AutoSize = True
+        Me.lblItem_Type.Font = New System.Drawing.Font("Arial", 9.0!, CType((System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Italic), System.Drawing.FontStyle), System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblItem_Type.ForeColor = System.Drawing.Color.Black
+        Me.lblItem_Type.Location = New System.Drawing.Point(305, 205)
+        Me.lblItem_Type.Name = "lblItem_Type"
+        Me.lblItem_Type.Size = New System.Drawing.Size(63, 15)
+        Me.lblItem_Type.TabIndex = 20
+        Me.lblItem_Type.Text = "Item Type"
         '
         'Label27
         '

@@ -78,7 +78,7 @@ Public Class SetupWizardTests
                       AnswerInputBox("Awaiting Photos")
                       dlg.btnAppraisal_Status.PerformClick()
                       AnswerInputBox("Silverware")
-                      dlg.btnItem_Category.PerformClick()
+                      dlg.btnItem_Type.PerformClick()
                       Assert.True(dlg.btnSaveAppraisals.Enabled)
                       dlg.btnSaveAppraisals.PerformClick()
                       Assert.False(dlg.btnSaveAppraisals.Enabled)
