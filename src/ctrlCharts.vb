@@ -497,38 +497,38 @@ Friend Class ctrlCharts
 
             newTbl = CreateEmptyTable()
             If newTbl IsNot Nothing Then
-                Dim b As System.Drawing.Bitmap = Nothing
+                Dim chartBitmap As System.Drawing.Bitmap = Nothing
                 Dim panelWidth As Integer = 0
                 Dim panelHeight As Integer = 0
                 If _chartType = _chartType_Pie And _ctrlPie IsNot Nothing Then
-                    b = _ctrlPie.CreateBitmapFromPanel(0)
+                    chartBitmap = _ctrlPie.CreateBitmapFromPanel(0)
                     panelWidth = _ctrlPie.Panel1.Width
                     panelHeight = _ctrlPie.Panel1.Height
                 ElseIf _chartType <> _chartType_Pie And _ctrlBar IsNot Nothing Then
-                    b = _ctrlBar.CreateBitmapFromPanel(0)
+                    chartBitmap = _ctrlBar.CreateBitmapFromPanel(0)
                     panelWidth = _ctrlBar.Panel1.Width
                     panelHeight = _ctrlBar.Panel1.Height
                 End If
 
-                If b IsNot Nothing Then
+                If chartBitmap IsNot Nothing Then
                     'Convert the printable maximum height and width maximum (in inches) into pixels for the chart image to save in the report
-                    Dim chartWidthInInches As Single = (panelWidth / b.HorizontalResolution)
-                    Dim chartHeightInInches As Single = (panelHeight / b.VerticalResolution)
+                    Dim chartWidthInInches As Single = (panelWidth / chartBitmap.HorizontalResolution)
+                    Dim chartHeightInInches As Single = (panelHeight / chartBitmap.VerticalResolution)
                     ' The limits are in inches, so pixel size is divided by the bitmap's DPI.
                     ' Example: a 1200 px wide panel at 96 DPI is 12.5 inches, over the 7.5 limit,
                     ' so the target box becomes 720 by 960 px.
                     If chartWidthInInches > printMaxWidth Or chartHeightInInches > printMaxHeight Then
-                        Dim newWidth As Integer = CInt(printMaxWidth * b.HorizontalResolution)
-                        Dim newHeight As Integer = CInt(printMaxHeight * b.VerticalResolution)
-                        Dim newImg As Drawing.Image = ResizeImage(b, newWidth, newHeight, True)
-                        If newImg IsNot b Then b.Dispose()
-                        b = CType(newImg, System.Drawing.Bitmap)
+                        Dim newWidth As Integer = CInt(printMaxWidth * chartBitmap.HorizontalResolution)
+                        Dim newHeight As Integer = CInt(printMaxHeight * chartBitmap.VerticalResolution)
+                        Dim newImg As Drawing.Image = ResizeImage(chartBitmap, newWidth, newHeight, True)
+                        If newImg IsNot chartBitmap Then chartBitmap.Dispose()
+                        chartBitmap = CType(newImg, System.Drawing.Bitmap)
                     End If
 
                     'The physical .bmp file is created in the temp directory before saving it as a byte array
                     Dim fileName As String = CreateTempDirTempFile(".bmp")
-                    b.Save(fileName)
-                    b.Dispose()
+                    chartBitmap.Save(fileName)
+                    chartBitmap.Dispose()
                     If IO.File.Exists(fileName) Then
                         Dim bytes() As Byte = IO.File.ReadAllBytes(fileName)
                         IO.File.Delete(fileName)
