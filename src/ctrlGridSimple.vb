@@ -57,8 +57,8 @@ Partial Class ctrlGridSimple
     ''' <param name="columnHdrs">specific column headers to use for this object (pipe-delim)</param>
     ''' <remarks></remarks>
     Friend Sub LoadDataTable(ByRef dtTbl As DataTable, columnHdrs As String)
-        Dim ar As String() = columnHdrs.Split("|")
-        Dim ii As Int32 = 0
+        Dim headerTexts As String() = columnHdrs.Split("|")
+        Dim colIdx As Int32 = 0
         Try
             Me.Cursor = Cursors.WaitCursor
             _isLoaded = False
@@ -83,18 +83,18 @@ Partial Class ctrlGridSimple
                         ' Headers map to columns by position. An empty entry hides that column, so
                         ' "|Name|Date" hides column 0. More entries than columns throws, and that
                         ' exception is logged.
-                        For ii = 0 To ar.GetUpperBound(0)
-                            Dim txt As String = ar(ii)
-                            If txt.Length = 0 Then
-                                .Columns(ii).Visible = False
+                        For colIdx = 0 To headerTexts.GetUpperBound(0)
+                            Dim headerText As String = headerTexts(colIdx)
+                            If headerText.Length = 0 Then
+                                .Columns(colIdx).Visible = False
                             Else
-                                .Columns(ii).HeaderText = txt
-                                .Columns(ii).AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
+                                .Columns(colIdx).HeaderText = headerText
+                                .Columns(colIdx).AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
                             End If
                         Next
-                        ' After the loop ii equals the number of header entries, so ii - 1 is the
-                        ' column of the last entry, which fills the remaining width.
-                        .Columns(ii - 1).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+                        ' After the loop colIdx equals the number of header entries, so colIdx - 1 is
+                        ' the column of the last entry, which fills the remaining width.
+                        .Columns(colIdx - 1).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
                     Else
                         ' With one column or fewer, the table is unbound and the grid shows
                         ' nothing.
@@ -112,7 +112,7 @@ Partial Class ctrlGridSimple
             gLogs.WriteToLog(ex, True, "")
         Finally
             Me.Cursor = Cursors.Default
-            Erase ar
+            Erase headerTexts
         End Try
     End Sub
 
@@ -204,8 +204,8 @@ Partial Class ctrlGridSimple
                 If .CurrentCell IsNot Nothing Then
                     ' The table must have a "KeyID" column. Without it, or with an empty cell
                     ' value, the exception is logged and no row is opened.
-                    Dim rwIdx As Int32 = .Columns("KeyID").Index
-                    Dim sKeyID As String = .CurrentRow.Cells(rwIdx).Value.ToString
+                    Dim keyColIdx As Int32 = .Columns("KeyID").Index
+                    Dim sKeyID As String = .CurrentRow.Cells(keyColIdx).Value.ToString
                     If sKeyID.Length > 0 Then
                         Dim dRow As DataRow = Nothing
                         ' The grid's key is matched as text against the copied table, and only the
