@@ -207,12 +207,10 @@ Partial Class ctrlGridSimple
                     Dim keyColIdx As Int32 = .Columns("KeyID").Index
                     Dim sKeyID As String = .CurrentRow.Cells(keyColIdx).Value.ToString
                     If sKeyID.Length > 0 Then
-                        Dim dRow As DataRow = Nothing
                         ' The grid's key is matched as text against the copied table, and only the
                         ' first matching row is raised.
                         For Each myRow As DataRow In _dtTbl.Rows
                             If myRow("KeyID").ToString = sKeyID Then
-                                dRow = myRow
                                 RaiseEvent _OpenDataRow(myRow)
                                 Exit For
                             End If
