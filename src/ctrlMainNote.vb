@@ -23,12 +23,12 @@ Friend Class ctrlMainNote
     Friend Sub InitializeControl()
         ' Any failing step is skipped and the next one still runs.
         On Error Resume Next
-        Dim sTemp As String = ""
+        Dim prefValue As String = ""
         Dim sNote As String = ""
         Dim sFontName As String = ""
         Dim iFontSize As Integer = 9
-        sTemp = gPrefs.UserPrefRead(_sectionKey, "StickyNote", False)
-        sNote = sTemp.Replace(_lineDelim, vbCrLf)
+        prefValue = gPrefs.UserPrefRead(_sectionKey, "StickyNote", False)
+        sNote = prefValue.Replace(_lineDelim, vbCrLf)
         txtNote.Text = sNote.ToString()
         lblHelp.Text = "My Notes"
         sFontName = gPrefs.UserPrefRead(_sectionKey, "StickyNoteFontName", False)
@@ -36,24 +36,24 @@ Friend Class ctrlMainNote
             sFontName = "Arial"
         Else
             ' The size is read only when a font name is stored; otherwise Arial at size 9 is used.
-            sTemp = gPrefs.UserPrefRead(_sectionKey, "StickyNoteFontSize", False)
-            If sTemp.Length > 0 Then
+            prefValue = gPrefs.UserPrefRead(_sectionKey, "StickyNoteFontSize", False)
+            If prefValue.Length > 0 Then
                 ' A stored size of 9.75 becomes the Integer 10.
-                If IsNumeric(sTemp) = True Then iFontSize = CType(sTemp, Single)
+                If IsNumeric(prefValue) = True Then iFontSize = CType(prefValue, Single)
             End If
         End If
         txtNote.Font = New Font(sFontName, CType(iFontSize, Single), FontStyle.Regular)
-        sTemp = gPrefs.UserPrefRead(_sectionKey, "StickyNoteColor", False)
-        If sTemp.Length > 0 Then
-            If IsNumeric(sTemp) = True Then
-                txtNote.ForeColor = Color.FromArgb(CType(sTemp, Integer))
+        prefValue = gPrefs.UserPrefRead(_sectionKey, "StickyNoteColor", False)
+        If prefValue.Length > 0 Then
+            If IsNumeric(prefValue) = True Then
+                txtNote.ForeColor = Color.FromArgb(CType(prefValue, Integer))
             End If
         End If
         _TextFontName = sFontName
         _TextFontSize = iFontSize
         ' An empty or non-numeric color fails this conversion, so _TextForeColor keeps its earlier
         ' value.
-        _TextForeColor = CType(sTemp, Integer)
+        _TextForeColor = CType(prefValue, Integer)
         RaiseEvent _FontStyleChanged()
     End Sub
 
@@ -62,10 +62,10 @@ Friend Class ctrlMainNote
     End Sub
 
     Friend Sub SaveStickyNote()
-        Dim sTemp As String = txtNote.Text
+        Dim noteText As String = txtNote.Text
         ' Only CRLF pairs are replaced; InitializeControl turns the delimiter back into CRLF.
-        sTemp = sTemp.Replace(vbCrLf, _lineDelim)
-        gPrefs.UserPrefSave(_sectionKey, "StickyNote", sTemp, False)
+        noteText = noteText.Replace(vbCrLf, _lineDelim)
+        gPrefs.UserPrefSave(_sectionKey, "StickyNote", noteText, False)
     End Sub
 
     Private Sub btnFont_Click(sender As Object, e As System.EventArgs) Handles btnFont.Click
