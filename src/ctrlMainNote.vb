@@ -29,7 +29,7 @@ Friend Class ctrlMainNote
         Dim iFontSize As Integer = 9
         prefValue = gPrefs.UserPrefRead(_sectionKey, "StickyNote", False)
         sNote = prefValue.Replace(_lineDelim, vbCrLf)
-        txtNote.Text = sNote.ToString()
+        txtNote.Text = sNote
         lblHelp.Text = "My Notes"
         sFontName = gPrefs.UserPrefRead(_sectionKey, "StickyNoteFontName", False)
         If sFontName.Length = 0 Then
@@ -42,7 +42,7 @@ Friend Class ctrlMainNote
                 If IsNumeric(prefValue) = True Then iFontSize = CType(prefValue, Single)
             End If
         End If
-        txtNote.Font = New Font(sFontName, CType(iFontSize, Single), FontStyle.Regular)
+        txtNote.Font = New Font(sFontName, iFontSize, FontStyle.Regular)
         prefValue = gPrefs.UserPrefRead(_sectionKey, "StickyNoteColor", False)
         If prefValue.Length > 0 Then
             If IsNumeric(prefValue) = True Then
