@@ -197,8 +197,8 @@ Friend Class fMain
                     PreferencesUpdated()
                 End If
             Else
-                Dim sTemp As String = "You are not connected to a database.  Please open a database by clicking on 'Utilities >> Open Database, or create a NEW database (Utilities >> New Database), then open the Setup Wizard to customize it."
-                MessageBox.Show(sTemp, NO_DB_CONNECTION, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Dim message As String = "You are not connected to a database.  Please open a database by clicking on 'Utilities >> Open Database, or create a NEW database (Utilities >> New Database), then open the Setup Wizard to customize it."
+                MessageBox.Show(message, NO_DB_CONNECTION, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
 
         Catch ex As Exception
