@@ -37,7 +37,7 @@ Friend Class fMain
             Me.Show()
             ' This flag is set only when every step above succeeded; after an exception it stays
             ' unset.
-            _isloaded = True
+            _isLoaded = True
 
         Catch ex As Exception
             WriteErrorLog("OpenPage Failed:" & vbCrLf & ex.Message, ex.ToString, True)

@@ -345,7 +345,7 @@ Class objSysReports
 						Case CtrlActions.ADD_LOOKUP_VALUE
 						Case CtrlActions.AUTONUM_RESEED
 						Case CtrlActions.AUTONUM
-							' Under action code 600, the field name picks the handler.
+							' A field's button was clicked: the field name picks the handler.
 							Select Case fieldName
 								Case "Security_List"
 									Dim selIdx As Integer = 0
